@@ -1,31 +1,6 @@
 Partial Public Class F_InscripcionTaller
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' The twelve leading line breaks push the text down inside lab_esperar.
-    ''' </summary>
-    Private Const VALIDANDO As String = vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    vbCrLf & _
-    "VALIDANDO INSCRIPCION, ESPERE . . ."
-
-    ''' <summary>
-    ''' The same twelve leading line breaks as VALIDANDO, so both messages appear at the same
-    ''' height.
-    ''' </summary>
-    Private Const ACTUALIZANDO As String = vbCrLf & vbCrLf & vbCrLf & _
-    vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & _
-    "ACTUALIZANDO GRUPOS, ESPERE . . ."
-
 #Region "CAMBIAR NIVEL O CUPO ACTIVO PARA EL CICLO EN CURSO"
 
     Private Sub CambiarNivelDeInscripciónToolStripMenuItem_Click(

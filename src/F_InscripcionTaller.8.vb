@@ -6,13 +6,6 @@ Imports Valida_Inscripcion_Taller
 Partial Public Class F_InscripcionTaller
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Twelve line breaks push the message down inside lab_esperar.
-    ''' </summary>
-    Private Const VALIDANDO = vbCrLf + vbCrLf + vbCrLf + vbCrLf + vbCrLf + vbCrLf + vbCrLf + vbCrLf +
-                            vbCrLf + vbCrLf + vbCrLf + vbCrLf +
-                            "VALIDANDO INSCRIPCION, ESPERE . . ."
-
     '*****************************************************************************************
     'TODO LO REFERENTE AL MANEJO DE LA INSCRIPCION A TALLER ESTA CONTENIDO EN ESTE ARCHI  *****
     'SOLO EXISTE UN BOTON DE CLICK PARA TODOS LOS GRUPOS DE LA CONTROL ARRAY        *****
