@@ -168,7 +168,7 @@ Partial Public Class F_InscripcionTaller
         If (usuario <> "") Then
             identity = usuario
         End If
-        Dim buscador As New DirectorySearcher
+        Dim buscador As New DirectorySearcher(New DirectoryEntry())
         buscador.Filter = String.Format("sAMAccountName=" + identity)
         buscador.PropertiesToLoad.Add("memberOf")
 
