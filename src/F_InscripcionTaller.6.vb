@@ -515,11 +515,11 @@ Partial Public Class F_InscripcionTaller
                 ' this If has no Else.
                 If Me.EsNumerico(clave_unica) Then
 
-                    ' lab_generacion must hold a number that fits a Short, or CShort throws. plan
-                    ' is whatever the last displayed student set, and 0 before any student was
-                    ' shown.
+                    ' lab_generacion shows "?" until a student is displayed, and Val reads it as 0.
+                    ' plan is whatever the last displayed student set, and 0 before any student
+                    ' was shown.
                     alerta_alumno_dt = Consulta_Alumno2_BD(clave_unica, sqlconexion, (Me.ciclo_inscripcion),
-                                                Me.periodo_inscripcion, CShort(Me.lab_generacion.Text), plan,
+                                                Me.periodo_inscripcion, CShort(Val(Me.lab_generacion.Text)), plan,
                                                 clave_carrera)
 
                     ' Nothing here means either no row for this student, cycle, period,
