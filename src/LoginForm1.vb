@@ -23,13 +23,15 @@ Public Class LoginForm1
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
         autenticado = False
         Try
-            ' La cuenta se busca por su sAMAccountName y se liga con su nombre distinguido.
+            ' La cuenta se busca por su sAMAccountName y se liga con su nombre distinguido, que es
+            ' lo que sigue a la última "/" de su ruta; RefreshCache hace la liga.
             Dim buscador As New DirectorySearcher(New DirectoryEntry())
             buscador.Filter = "sAMAccountName=" & UsernameTextBox.Text
             Dim cuenta As SearchResult = buscador.FindOne
             If cuenta IsNot Nothing AndAlso PasswordTextBox.Text <> "" Then
-                Dim entrada As New DirectoryEntry(cuenta.Path, CStr(cuenta.Properties("distinguishedName")(0)), PasswordTextBox.Text)
-                autenticado = entrada.NativeObject IsNot Nothing
+                Dim entrada As New DirectoryEntry(cuenta.Path, cuenta.Path.Substring(cuenta.Path.LastIndexOf("/") + 1), PasswordTextBox.Text)
+                entrada.RefreshCache()
+                autenticado = True
             End If
         Catch ex As Exception
             autenticado = False
