@@ -11,7 +11,7 @@ Public Class Trabajos
             forma.Close()
         Else
             Assert.NotEmpty(Mensajes)
-            Assert.True(forma.IsDisposed OrElse Not forma.Visible)
+            Assert.True(forma.IsDisposed OrElse Lista(forma, "2101_002_5002_1") Is Nothing)
         End If
     End Sub
 
@@ -78,6 +78,9 @@ Public Class Trabajos
         Contesta(Elige(0))
         Llama(forma, "CambiarTipoDeCupoToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Assert.Equal("CUPO: 25", Texto(forma, "Label2"))
+        Contesta(Sub(f) f.Close())
+        Llama(forma, "CambiarTipoDeCupoToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Assert.Equal({"NO HIZO EL CAMBIO DE TIPO DE CUPO"}, Mensajes)
         forma.Close()
     End Sub
 
