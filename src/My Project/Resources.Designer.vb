@@ -1,8 +1,6 @@
 '------------------------------------------------------------------------------
 ' Recursos de la aplicación (My.Resources): las imágenes fondo y nfoto.
 '------------------------------------------------------------------------------
-Option Strict On
-Option Explicit On
 
 Namespace My.Resources
 

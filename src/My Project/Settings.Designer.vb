@@ -2,8 +2,6 @@
 ' Configuración de la aplicación (My.Settings): la cadena de conexión Meztli.
 ' Su valor de inicio está en app.config.
 '------------------------------------------------------------------------------
-Option Strict On
-Option Explicit On
 
 Namespace My
 
