@@ -45,7 +45,7 @@ Public Module Procedimientos
         SyncLock candado
             Using comando As New SqliteCommand(sql, base)
                 For Each p In parametros
-                    comando.Parameters.AddWithValue(If(p.Key.StartsWith("@"), p.Key, "@" & p.Key), If(p.Value, DBNull.Value))
+                    comando.Parameters.AddWithValue(p.Key, If(p.Value, DBNull.Value))
                 Next
                 Using lector As SqliteDataReader = comando.ExecuteReader()
                     Do
