@@ -296,7 +296,7 @@ Partial Public Class F_InscripcionTaller
                     ' gives CUPOS.TOTAL, anything else gives INTERMEDIO. This is read for -1, -2
                     ' and 1 but not for -3. When it is absent, cupo_activo keeps whatever value
                     ' the caller passed in.
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else
@@ -314,7 +314,7 @@ Partial Public Class F_InscripcionTaller
                                     vbCrLf & "Favor de volver a intentar la inscripción en otro Grupo", _
                                     "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Update()
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else
@@ -341,7 +341,7 @@ Partial Public Class F_InscripcionTaller
 
                     Return EDO_CONSULTA_BD.ERRORR
                 ElseIf CInt(mi_dataset.Tables(0).Rows(0).Item(0)) = 1 Then
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else
@@ -451,7 +451,7 @@ Partial Public Class F_InscripcionTaller
                 If CInt(mi_dataset.Tables(0).Rows(0).Item(0)) = -1 Then
                     MessageBox.Show("NO se logró Inscribir la Materia.", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Update()
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else
@@ -468,7 +468,7 @@ Partial Public Class F_InscripcionTaller
                     MessageBox.Show("NO se logró Inscribir la Materia. El CUPO de la Materia esta completo." & vbCrLf & _
                                     vbCrLf & "Favor de volver a intentar la inscripción en otro Grupo", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Update()
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else
@@ -496,7 +496,7 @@ Partial Public Class F_InscripcionTaller
                     Return EDO_CONSULTA_BD.ERRORR
                 ElseIf CInt(mi_dataset.Tables(0).Rows(0).Item(0)) = 1 Then
 
-                    If mi_dataset.Tables(1) IsNot Nothing AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
+                    If mi_dataset.Tables.Count > 1 AndAlso mi_dataset.Tables(1).Rows.Count > 0 Then
                         If CBool(mi_dataset.Tables(1).Rows(0).Item(0)) Then
                             cupo_activo = CUPOS.TOTAL
                         Else

@@ -99,7 +99,7 @@ Partial Public Class F_InscripcionTaller
                 If (ds_resultado_eliminar_materia.Tables(0).Rows(0).Item(0) = -1) Then
                     MessageBox.Show("NO se logró Eliminar la Materia.", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Me.Update()
-                    If (Not ds_resultado_eliminar_materia.Tables(1) Is Nothing AndAlso ds_resultado_eliminar_materia.Tables(1).Rows.Count > 0) Then
+                    If (ds_resultado_eliminar_materia.Tables.Count > 1 AndAlso ds_resultado_eliminar_materia.Tables(1).Rows.Count > 0) Then
                         ' A True flag maps to CUPOS.TOTAL and anything else to CUPOS.INTERMEDIO.
                         ' Actualiza_Listado_Alumnos only refreshes for these two values.
                         Dim resultado_cupo_activo As Boolean = CType(ds_resultado_eliminar_materia.Tables(1).Rows(0).Item(0), Boolean)
@@ -125,7 +125,7 @@ Partial Public Class F_InscripcionTaller
                     Return EDO_CONSULTA_BD.ERRORR
 
                 ElseIf (ds_resultado_eliminar_materia.Tables(0).Rows(0).Item(0) = 1) Then
-                    If (Not ds_resultado_eliminar_materia.Tables(1) Is Nothing AndAlso ds_resultado_eliminar_materia.Tables(1).Rows.Count > 0) Then
+                    If (ds_resultado_eliminar_materia.Tables.Count > 1 AndAlso ds_resultado_eliminar_materia.Tables(1).Rows.Count > 0) Then
                         Dim resultado_cupo_activo As Boolean = CType(ds_resultado_eliminar_materia.Tables(1).Rows(0).Item(0), Boolean)
                         If (resultado_cupo_activo = True) Then
                             Me.cupo_activo = CUPOS.TOTAL

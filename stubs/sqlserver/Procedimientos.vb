@@ -101,9 +101,11 @@ Public Module Procedimientos
         Return Ejecuta(sql, p)(0).Filas
     End Function
 
+    ''' <summary>El estado y, sólo cuando el nivel tiene renglón de cupo, el cupo activo como segundo resultado.</summary>
     Private Function Estado(ByVal codigo As Integer, ByVal cupo As Resultado) As List(Of Resultado)
         Dim res As New Resultado With {.Columnas = New List(Of String) From {"resultado"}, .Tipos = New List(Of String) From {"int"}}
         res.Filas.Add(New Object() {codigo})
+        If cupo.Filas.Count = 0 Then Return New List(Of Resultado) From {res}
         Return New List(Of Resultado) From {res, cupo}
     End Function
 
