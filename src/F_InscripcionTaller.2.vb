@@ -153,10 +153,10 @@ Partial Public Class F_InscripcionTaller
                         ' MODALIDAD ACTUAL
                         modalidad_inscripcion = CType(CShort(DS_DatosInscripcion.Tables(6).Rows(0)("id_tipo_modalidad")), MODALIDAD)
 
+                    Else
+                        ' Without a modality row the enrolment runs in cut-line mode.
+                        modalidad_inscripcion = MODALIDAD.LINEA_CORTE
                     End If
-                    ' modalidad_inscripcion is set to LINEA_CORTE on every path through this
-                    ' block, whatever table 6 held.
-                    modalidad_inscripcion = MODALIDAD.LINEA_CORTE
 
                     'Obtendrá los grupos abiertos por nivel
                     If (DS_DatosInscripcion IsNot Nothing) AndAlso (DS_DatosInscripcion.Tables(5) IsNot Nothing AndAlso

@@ -162,6 +162,7 @@ Partial Public Class F_InscripcionTaller
             End If
         Next
         Me.panel_principal.Refresh()
+        Return True
     End Function
     ''' <summary>
     ''' Refreshes the existing cards in place after an enrolment and builds none. A group that got
@@ -203,6 +204,7 @@ Partial Public Class F_InscripcionTaller
             Actualiza_Panel_Existente(grupo, dt_inscritos)
         Next
         Me.panel_principal.Refresh()
+        Return True
     End Function
     ''' <summary>
     ''' Builds one card by copying sizes and styles from TableLayoutPanel1 and TableLayoutPanel4.
@@ -351,7 +353,7 @@ Partial Public Class F_InscripcionTaller
                                     CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).Refresh()
                                 End If
                             Else
-                                CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).Clear()
+                                CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).Items.Clear()
                                 CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).BackColor = Color.White
                                 CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).ForeColor = Color.Black
                                 CType(CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2), ListView).HideSelection = False

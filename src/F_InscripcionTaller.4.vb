@@ -61,9 +61,10 @@ Partial Public Class F_InscripcionTaller
 
     'Hacemos la consulta masiva con la clave de carrera y el plan de estudios que se seleccionó
     Private Function Consulta_Datos_Inscripcion_BD(ByVal carrera As String, ByVal ciclo As String, ByVal periodo As String, ByVal nivel As Int16) As DataSet
-        ' The DataSet is created once and reused. Fill adds rows to the tables it already holds,
-        ' which keeps Tables(0) as subjects and Tables(1) as kardex rows across calls.
+        ' The DataSet is created once and reused. Its tables are dropped before each Fill, so a
+        ' second call holds only the new query's rows.
         If DS_DatosInscripcion Is Nothing Then DS_DatosInscripcion = New DataSet()
+        DS_DatosInscripcion.Tables.Clear()
 
         'Se crea el comando pasándole como parámetors el nombre del procedimiento almacenado y la conexión.
         Dim da As New SqlDataAdapter("Consulta_Datos_Inscripcion2", sqlconexion)
@@ -234,7 +235,7 @@ Partial Public Class F_InscripcionTaller
         lv.Columns.Add(lv_grupo0.Columns(2).Name, lv_grupo0.Columns(2).Text, lv_grupo0.Columns(2).Width, HorizontalAlignment.Left, "2")
         lv.FullRowSelect = lv_grupo0.FullRowSelect
         lv.GridLines = lv_grupo0.GridLines
-        lv.LabelWrap = lv_grupo0.Scrollable
+        lv.LabelWrap = lv_grupo0.LabelWrap
         lv.MultiSelect = lv_grupo0.MultiSelect
         lv.Scrollable = lv_grupo0.Scrollable
         lv.Name = name_list
@@ -339,7 +340,7 @@ Partial Public Class F_InscripcionTaller
             sqlconexion.Close()
             If DT_materiasxplan IsNot Nothing AndAlso DT_materiasxplan.Rows.Count > 0 Then
                 ' Only the first matching row is read, and clave_tipo is written only when a row
-                ' exists. Errors return False without any message.
+                ' exists. Errors show a message and return False.
                 clave_tipo = CType(DT_materiasxplan.Rows(0).Item("clave_tipo"), Int16)
                 If DT_materiasxplan IsNot Nothing Then
                     DT_materiasxplan.Dispose()
@@ -348,6 +349,7 @@ Partial Public Class F_InscripcionTaller
                 Return True
             End If
         Catch ex As Exception
+            MessageBox.Show("Ocurrió un error al consultar la BD", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
             If DT_materiasxplan IsNot Nothing Then
                 DT_materiasxplan.Dispose()
                 DT_materiasxplan = Nothing

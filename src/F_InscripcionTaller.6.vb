@@ -30,6 +30,7 @@ Partial Public Class F_InscripcionTaller
 
             ' NINGUNO means nothing was picked, so level, quota and groups stay as they were.
             If nivel_seleccionado <> NIVELES.NINGUNO Then
+                Dim nivel_anterior As NIVELES = Me.nivel_taller
                 'Asigna el Nuevo Nivel
                 Me.nivel_taller = nivel_seleccionado
                 lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
@@ -88,11 +89,16 @@ Partial Public Class F_InscripcionTaller
                         Me.Update()
                     End If
                 Else
+                    ' Without the quota of the new level, the level and its label go back to the
+                    ' previous one, which the panels still show.
+                    Me.nivel_taller = nivel_anterior
+                    lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
                     If clave_carrera = "001" Then
                         MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
                         "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
-
+                        MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
+                        "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
 
                     Me.Update()

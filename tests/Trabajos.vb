@@ -21,6 +21,9 @@ Public Class Trabajos
         Assert.Equal("DISEÑO GRÁFICO", Texto(forma, "lab_nombre_carrera"))
         Assert.Equal("I", Texto(forma, "lab_nivel_taller"))
         Assert.Contains("100002", Alumnos(Lista(forma, "2101_002_5002_1")))
+        Dim grupos As Integer = Campo(forma, "DS_DatosInscripcion").Tables(5).Rows.Count
+        Llama(forma, "Consulta_Datos_Inscripcion_BD", "002", "2026-2027", "S2", 1S)
+        Assert.Equal(grupos, Campo(forma, "DS_DatosInscripcion").Tables(5).Rows.Count)
         forma.Close()
     End Sub
 
@@ -38,11 +41,12 @@ Public Class Trabajos
 
     <Fact>
     Public Sub Click_En_Un_Grupo_Inscribe_Mueve_Y_Quita_Al_Alumno()
+        Consulta("update modalidades_inscripcion set id_tipo_modalidad = 1 where clave_carrera = '002'")
         Dim forma = Abre(SIAA)
         Busca(forma, "100001")
         Click(forma, "2101_001_5001_1")
         Assert.Contains("100001", Alumnos(Lista(forma, "2101_001_5001_1")))
-        Assert.Equal(1, Consulta("select num_oportunidad from inscripciones where clave_unica = 100001").Rows(0)(0))
+        Assert.Equal({1, 1}, Consulta("select num_oportunidad, tipo_modalidad from inscripciones where clave_unica = 100001").Rows(0).ItemArray.Select(Function(v) CInt(v)))
 
         Busca(forma, "100001")
         Click(forma, "2101_002_5002_1")
@@ -54,6 +58,7 @@ Public Class Trabajos
         Assert.DoesNotContain("100001", Alumnos(Lista(forma, "2101_002_5002_1")))
         Assert.Equal(0, Consulta("select * from inscripciones where clave_unica = 100001").Rows.Count)
         Assert.Empty(Mensajes)
+        Consulta("update modalidades_inscripcion set id_tipo_modalidad = 2 where clave_carrera = '002'")
         forma.Close()
     End Sub
 
@@ -65,6 +70,17 @@ Public Class Trabajos
         Assert.Equal("II", Texto(forma, "lab_nivel_taller"))
         Assert.NotNull(Lista(forma, "2102_001_5003_2"))
         Assert.Null(Lista(forma, "2101_002_5002_1"))
+        Llama(forma, "Elimina_Paneles_Existentes")
+        Dim grupos = Llama(forma, "Regresa_Lista_Grupos_TallerxNivel", 2S, Llama(forma, "Consulta_Talleres_BD", "002", "2026-2027", "S2"))
+        Assert.True(Llama(forma, "Ajustar_Numero_PanelesxGrupos_inicial", grupos, False))
+
+        Consulta("delete from CupoActivoxNivelxCarrera where clave_carrera = '002' and nivel_materia = 1")
+        Contesta(Elige(0))
+        Menu(forma, "CambiarNivelDeInscripciónToolStripMenuItem").PerformClick()
+        Assert.Equal({"Ocurrió un error al consultar la BD, NO se cambió el NIVEL"}, Mensajes)
+        Assert.Equal("II", Texto(forma, "lab_nivel_taller"))
+        Assert.NotNull(Lista(forma, "2102_001_5003_2"))
+        Consulta("insert into CupoActivoxNivelxCarrera values ('002', 1, 0)")
         forma.Close()
     End Sub
 
@@ -90,6 +106,7 @@ Public Class Trabajos
         Consulta("insert into inscripciones values (100005, '2026-2027', 'S2', 2101, '001', 5001, 1, '002', 1, '', 2, 1, 2005, '002', 2023, 'otro')")
         Menu(forma, "ActualizarToolStripMenuItem").PerformClick()
         Assert.Contains("100005", Alumnos(Lista(forma, "2101_001_5001_1")))
+        Assert.True(Llama(forma, "Actualiza_Inscritos_PanelesxGrupos", Campo(forma, "lista_gruposxnivel")))
         Consulta("delete from inscripciones where clave_unica = 100005")
         forma.Close()
     End Sub
