@@ -160,21 +160,17 @@ Public Class Reglas
         Assert.Equal({"2", "La materia ya está aprobada"}, {evaluaciones, mensaje})
     End Sub
 
-    ''' <summary>Inscribe la clave en el grupo 002 de la materia 2101 con el procedimiento, como lo hace el click.</summary>
-    Private Function Inserta(ByVal forma As Form, ByVal clave As String) As String
-        Return Llama(forma, "Inserta_Materia_Inscrita_BD", clave, "002", "2101", "002", 1S, "2026-2027", "S2",
-                     CUPOS.INTERMEDIO, "5002", "1", "", 2S, 1S, 2018S, "002", 2023S, "prueba").ToString()
-    End Function
-
-    Private ReadOnly YA_INSCRITA As String = "NO se logró Inscribir la Materia. Ya la tenía Inscrita."
-    Private ReadOnly CUPO_LLENO As String = "NO se logró inscribir la Materia. El CUPO de la Materia está completo." & vbCrLf & vbCrLf &
-                                           "Favor de volver a intentar la inscripción en otro Grupo"
-
     <Fact>
     Public Sub Inscribir_Distingue_Ya_Inscrita_Y_Cupo_Lleno()
         Dim forma = Abre(SIAA)
-        Assert.Equal({"YA_INSCRITA", "CORRECTO", "CUPO_LLENO"}, {Inserta(forma, "100002"), Inserta(forma, "100006"), Inserta(forma, "100005")})
-        Assert.Equal({YA_INSCRITA, CUPO_LLENO}, Mensajes)
+        Dim inserta = Function(clave As String) Llama(forma, "Inserta_Materia_Inscrita_BD", clave, "002", "2101", "002", 1S, "2026-2027", "S2",
+                                                       CUPOS.INTERMEDIO, "5002", "1", "", 2S, 1S, 2018S, "002", 2023S, "prueba")
+        Assert.Equal("YA_INSCRITA", inserta("100002").ToString())
+        Assert.Equal("CORRECTO", inserta("100006").ToString())
+        Assert.Equal("CUPO_LLENO", inserta("100005").ToString())
+        Assert.Equal({"NO se logró Inscribir la Materia. Ya la tenía Inscrita.",
+                      "NO se logró inscribir la Materia. El CUPO de la Materia está completo." & vbCrLf & vbCrLf &
+                      "Favor de volver a intentar la inscripción en otro Grupo"}, Mensajes)
         Consulta("delete from inscripciones where clave_unica = 100006")
         forma.Close()
     End Sub
@@ -189,12 +185,10 @@ Public Class Reglas
         Busca(forma, "100001")
         Click(forma, "2101_002_5002_1")
         Assert.Equal("002", Consulta("select clave_grupo from inscripciones where clave_unica = 100001").Rows(0)(0))
-        Assert.Equal({"YA_INSCRITA", "CORRECTO", "CUPO_LLENO"}, {Inserta(forma, "100002"), Inserta(forma, "100006"), Inserta(forma, "100005")})
-        Consulta("delete from inscripciones where clave_unica = 100006")
         Busca(forma, "100001")
         Click(forma, "2101_002_5002_1")
         Assert.Equal(0, Consulta("select * from inscripciones where clave_unica = 100001").Rows.Count)
-        Assert.Equal({YA_INSCRITA, CUPO_LLENO}, Mensajes)
+        Assert.Empty(Mensajes)
         Consulta("insert into CupoActivoxNivelxCarrera values ('002', 1, 0)")
         forma.Close()
     End Sub
