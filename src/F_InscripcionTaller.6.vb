@@ -93,13 +93,8 @@ Partial Public Class F_InscripcionTaller
                     ' previous one, which the panels still show.
                     Me.nivel_taller = nivel_anterior
                     lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
-                    If clave_carrera = "001" Then
-                        MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
-                        "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Else
-                        MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
-                        "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    End If
+                    MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
+                    "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     Me.Update()
                 End If
