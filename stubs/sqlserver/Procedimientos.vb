@@ -101,8 +101,19 @@ Public Module Procedimientos
         Return Ejecuta(sql, p)(0).Filas
     End Function
 
-    ''' <summary>El estado y, sólo cuando el nivel tiene renglón de cupo, el cupo activo como segundo resultado.</summary>
-    Private Function Estado(ByVal codigo As Integer, ByVal cupo As Resultado) As List(Of Resultado)
+    ''' <summary>
+    ''' Corre el cambio de un procedimiento de inscripción y regresa su estado (el que da el cambio;
+    ''' -3 si SQLite falla) y, sólo cuando el nivel tiene renglón de cupo, el cupo activo como
+    ''' segundo resultado.
+    ''' </summary>
+    Private Function Estado(ByVal p As Dictionary(Of String, Object), ByVal cambio As Func(Of Integer)) As List(Of Resultado)
+        Dim cupo As Resultado = Ejecuta(CUPO_NIVEL, p)(0)
+        Dim codigo As Integer
+        Try
+            codigo = cambio()
+        Catch ex As SqliteException
+            codigo = -3
+        End Try
         Dim res As New Resultado With {.Columnas = New List(Of String) From {"resultado"}, .Tipos = New List(Of String) From {"int"}}
         res.Filas.Add(New Object() {codigo})
         If cupo.Filas.Count = 0 Then Return New List(Of Resultado) From {res}
@@ -150,46 +161,30 @@ Public Module Procedimientos
                                " where c.clave_unica = @clave_unica and c.clave_carrera = @carrera and c.Activo = 1" &
                                " and f.clave_ciclo_escolar = @ciclo and f.periodo = @periodo", p)
             Case "Inserta_Materia_InscritaxClaveUnica5"
-                Dim cupo As Resultado = Ejecuta(CUPO_NIVEL, p)(0)
-                Try
-                    If Filas("select 1 from inscripciones where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar" &
-                             " and periodo = @periodo and clave_materia = @clave_materia", p).Count > 0 Then Return Estado(-1, cupo)
-                    If Grupo_Lleno(p, "@clave_materia", "@clave_grupo") Then Return Estado(-2, cupo)
-                    Ejecuta("insert into inscripciones (clave_unica, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor," &
-                            " nivel_materia, clave_carrera_materia, num_oportunidad, cadena_autoriza, tipo_modalidad, actualiza_inscrito," &
-                            " clave_plan_estudios, carrera, generacion, usuario) values (@clave_unica, @clave_ciclo_escolar, @periodo," &
-                            " @clave_materia, @clave_grupo, @rpe_profesor, @nivel_materia, @clave_carrera_materia, @num_oportunidad," &
-                            " @cadena_autoriza, @tipo_modalidad, @actualiza_inscrito, @plan, @carrera, @generacion, @usuario)", p)
-                Catch ex As SqliteException
-                    Return Estado(-3, cupo)
-                End Try
-                Return Estado(1, cupo)
+                Return Estado(p, Function()
+                                     If Filas("select 1 from inscripciones where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar" &
+                                              " and periodo = @periodo and clave_materia = @clave_materia", p).Count > 0 Then Return -1
+                                     If Grupo_Lleno(p, "@clave_materia", "@clave_grupo") Then Return -2
+                                     Ejecuta("insert into inscripciones (clave_unica, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor," &
+                                             " nivel_materia, clave_carrera_materia, num_oportunidad, cadena_autoriza, tipo_modalidad, actualiza_inscrito," &
+                                             " clave_plan_estudios, carrera, generacion, usuario) values (@clave_unica, @clave_ciclo_escolar, @periodo," &
+                                             " @clave_materia, @clave_grupo, @rpe_profesor, @nivel_materia, @clave_carrera_materia, @num_oportunidad," &
+                                             " @cadena_autoriza, @tipo_modalidad, @actualiza_inscrito, @plan, @carrera, @generacion, @usuario)", p)
+                                     Return 1
+                                 End Function)
             Case "Actualiza_Materia_InscritaxClaveUnica2"
-                Dim cupo As Resultado = Ejecuta(CUPO_NIVEL, p)(0)
-                Try
-                    If Grupo_Lleno(p, "@clave_materia_new", "@clave_grupo_new") Then Return Estado(-2, cupo)
-                    Dim cambiadas As Long = Ejecuta("update inscripciones set clave_materia = @clave_materia_new, clave_grupo = @clave_grupo_new," &
-                        " rpe_profesor = @rpe_profesor_new, nivel_materia = coalesce((select g.nivel_materia from grupos_taller g" &
-                        " where g.clave_ciclo_escolar = @clave_ciclo_escolar and g.periodo = @periodo and g.clave_materia = @clave_materia_new" &
-                        " and g.clave_grupo = @clave_grupo_new), @nivel_materia)" &
-                        " where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar and periodo = @periodo" &
-                        " and clave_materia = @clave_materia_ins and clave_grupo = @clave_grupo_ins", p)(0).Cuenta
-                    If cambiadas = 0 Then Return Estado(-1, cupo)
-                Catch ex As SqliteException
-                    Return Estado(-3, cupo)
-                End Try
-                Return Estado(1, cupo)
+                Return Estado(p, Function()
+                                     If Grupo_Lleno(p, "@clave_materia_new", "@clave_grupo_new") Then Return -2
+                                     Return If(Ejecuta("update inscripciones set clave_materia = @clave_materia_new, clave_grupo = @clave_grupo_new," &
+                                         " rpe_profesor = @rpe_profesor_new, nivel_materia = coalesce((select g.nivel_materia from grupos_taller g" &
+                                         " where g.clave_ciclo_escolar = @clave_ciclo_escolar and g.periodo = @periodo and g.clave_materia = @clave_materia_new" &
+                                         " and g.clave_grupo = @clave_grupo_new), @nivel_materia)" &
+                                         " where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar and periodo = @periodo" &
+                                         " and clave_materia = @clave_materia_ins and clave_grupo = @clave_grupo_ins", p)(0).Cuenta = 0, -1, 1)
+                                 End Function)
             Case "Elimina_Materia_InscritaxClaveUnica2"
-                Dim cupo As Resultado = Ejecuta(CUPO_NIVEL, p)(0)
-                Try
-                    If Ejecuta("delete from inscripciones where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar" &
-                               " and periodo = @periodo and clave_materia = @clave_materia and clave_grupo = @clave_grupo", p)(0).Cuenta = 0 Then
-                        Return Estado(-1, cupo)
-                    End If
-                Catch ex As SqliteException
-                    Return Estado(-3, cupo)
-                End Try
-                Return Estado(1, cupo)
+                Return Estado(p, Function() If(Ejecuta("delete from inscripciones where clave_unica = @clave_unica and clave_ciclo_escolar = @clave_ciclo_escolar" &
+                                                       " and periodo = @periodo and clave_materia = @clave_materia and clave_grupo = @clave_grupo", p)(0).Cuenta = 0, -1, 1))
         End Select
         Throw New InvalidOperationException("Could not find stored procedure '" & nombre & "'.")
     End Function
