@@ -179,18 +179,8 @@ Public Class Reglas
     <Fact>
     Public Sub Inscribir_Mover_Y_Quitar_Con_Un_Solo_Resultado()
         Consulta("delete from CupoActivoxNivelxCarrera where clave_carrera = '002' and nivel_materia = 1")
-        Dim forma = Abre(SIAA)
-        Busca(forma, "100001")
-        Click(forma, "2101_001_5001_1")
-        Busca(forma, "100001")
-        Click(forma, "2101_002_5002_1")
-        Assert.Equal("002", Consulta("select clave_grupo from inscripciones where clave_unica = 100001").Rows(0)(0))
-        Busca(forma, "100001")
-        Click(forma, "2101_002_5002_1")
-        Assert.Equal(0, Consulta("select * from inscripciones where clave_unica = 100001").Rows.Count)
-        Assert.Empty(Mensajes)
+        Call New Trabajos().Click_En_Un_Grupo_Inscribe_Mueve_Y_Quita_Al_Alumno()
         Consulta("insert into CupoActivoxNivelxCarrera values ('002', 1, 0)")
-        forma.Close()
     End Sub
 
     <Fact>
