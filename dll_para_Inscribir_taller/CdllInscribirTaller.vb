@@ -39,22 +39,22 @@ Public Class CdllInscribirTaller
 
     ''' <summary>
     ''' True: se inscribe el grupo. False: la forma lee las banderas. Ya tiene taller en el ciclo:
-    ''' nombre_crtl recibe el nombre de esa tarjeta, y mat_republicar (es la misma tarjeta) o
+    ''' nombre_ctrl recibe el nombre de esa tarjeta, y mat_republicar (es la misma tarjeta) o
     ''' se_revalido (es otra) queda en True. Materia aprobada, o fuera del plan sin autorización ni
     ''' revalidación: False con las banderas como llegaron.
     ''' </summary>
     Public Function Valida_Materia_Inscribirla(ByRef clave_matxtrelacion As String, ByRef si_cumplerequisito As Boolean,
-                                               ByRef se_revalido As Boolean, ByRef nombre_crtl As String,
-                                               ByVal materia_revalidada As String, ByRef mat_republicar As Boolean,
-                                               ByRef lacatalogada_disenio As String, ByVal panel As Control,
+                                               ByRef se_revalido As Boolean, ByRef nombre_ctrl As String,
+                                               ByVal nombre_ctrl_click As String, ByRef mat_republicar As Boolean,
+                                               ByRef cadena_autoriza As String, ByVal panel As Control,
                                                ByRef tipo_modalidad As Short, ByRef es_muestralibre As Boolean,
                                                ByVal modalidad As Short, ByVal generacion As String) As Boolean
 
         If DT_Taller_Inscrito IsNot Nothing AndAlso DT_Taller_Inscrito.Rows.Count > 0 Then
             Dim inscrito As DataRow = DT_Taller_Inscrito.Rows(0)
-            nombre_crtl = CStr(inscrito("clave_materia")) & "_" & CStr(inscrito("clave_grupo")) & "_" &
+            nombre_ctrl = CStr(inscrito("clave_materia")) & "_" & CStr(inscrito("clave_grupo")) & "_" &
                           CStr(inscrito("rpe_profesor")) & "_" & CStr(inscrito("nivel_materia"))
-            If nombre_crtl = materia_revalidada Then
+            If nombre_ctrl = nombre_ctrl_click Then
                 mat_republicar = True
             Else
                 se_revalido = True
@@ -67,16 +67,16 @@ Public Class CdllInscribirTaller
         End If
 
         If Esta_En_Tabla(DT_Existe_En_Plan, clave_materia) Then
-            lacatalogada_disenio = "MATERIA DEL PLAN " & plan_alumno
+            cadena_autoriza = "MATERIA DEL PLAN " & plan_alumno
         ElseIf Esta_En_Tabla(DT_Mat_Autoriz, clave_materia) Then
-            lacatalogada_disenio = "MATERIA AUTORIZADA AL ALUMNO"
+            cadena_autoriza = "MATERIA AUTORIZADA AL ALUMNO"
         Else
             Dim relacion As String = Busca_Materia_Relacionada()
             If relacion = "" Then
                 Return False
             End If
             clave_matxtrelacion = relacion
-            lacatalogada_disenio = "INSCRITA POR REVALIDACION DE LA MATERIA " & relacion
+            cadena_autoriza = "INSCRITA POR REVALIDACION DE LA MATERIA " & relacion
         End If
 
         tipo_modalidad = modalidad

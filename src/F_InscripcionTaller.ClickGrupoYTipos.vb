@@ -10,7 +10,7 @@ Partial Public Class F_InscripcionTaller
     'TODO LO REFERENTE AL MANEJO DE LA INSCRIPCION A TALLER ESTA CONTENIDO EN ESTE ARCHI  *****
     'SOLO EXISTE UN BOTON DE CLICK PARA TODOS LOS GRUPOS DE LA CONTROL ARRAY        *****
     '*****************************************************************************************
-    Private Sub Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Click_Grupo(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         ' Every group button shares this handler. A click while borro is True does no enrollment
         ' work and only clears borro at the bottom, so the click after a deletion or a sample-free
@@ -30,27 +30,27 @@ Partial Public Class F_InscripcionTaller
                 DS_Alumno = New DataSet
             End If
 
-            Dim clave_gpo_equivalente As String = ""
+            Dim rpe_profesor As String = ""
             Dim clave_matxtrelacion As String = ""
             ' Starts True. If the validator rejects the enrollment and leaves this and the two
             ' earlier flags unchanged, the requirements message below is what the user sees.
             Dim si_cumplerequisito As Boolean = True
-            Dim lacatalogada_disenio As String = ""
-            Dim nombre_crtl As String = ""
+            Dim cadena_autoriza As String = ""
+            Dim nombre_ctrl As String = ""
             Dim se_revalido As Boolean = False
             ' Late-bound read of Name. Every control wired to this handler must expose Name, and
             ' this compiles only with Option Strict Off.
-            Dim materia_revalidada As String = sender.name
+            Dim nombre_ctrl_click As String = sender.name
             Dim es_muestralibre As Boolean = False
 
             Dim nivel_materia As String = ""
-            Dim panel_c As CUPOS
+            Dim cupo_inscribe As CUPOS
 
             Dim mat_republicar As Boolean
 
             ' Every key used below comes from the clicked control's name through this call. If it
             ' fails, the click only hides the wait label and returns focus.
-            If Regresa_Datos_Materia(sender.name, clave_materia, clave_grupo, clave_gpo_equivalente, nivel_materia) Then
+            If Regresa_Datos_Materia(sender.name, clave_materia, clave_grupo, rpe_profesor, nivel_materia) Then
 
                 Dim frm_datos_alumno As New F_Alumno(clave_materia, clave_grupo, ciclo_inscripcion, periodo_inscripcion, clave_carrera, sqlconexion, clave_unica, lab_generacion.Text) 'DEBE SER EL 1ER DATO
                 Dim oportunidad_aux As Short = 0
@@ -100,35 +100,35 @@ Partial Public Class F_InscripcionTaller
                     ' se_revalido, si_cumplerequisito, es_muestralibre. The first one that is True
                     ' wins.
                     If obj_valida_inscripcion.Valida_Materia_Inscribirla(clave_matxtrelacion, si_cumplerequisito,
-                                                                  se_revalido, nombre_crtl, materia_revalidada,
-                                                                  mat_republicar, lacatalogada_disenio, panel_principal, tipo_modalidad, es_muestralibre,
+                                                                  se_revalido, nombre_ctrl, nombre_ctrl_click,
+                                                                  mat_republicar, cadena_autoriza, panel_principal, tipo_modalidad, es_muestralibre,
                                                                      modalidad_inscripcion, lab_generacion.Text) Then
                         If Not obj_valida_inscripcion Is Nothing Then
                             obj_valida_inscripcion = Nothing
                         End If
-                        ' Copy taken before the insert. The insert receives panel_c, and the
-                        ' comparison after it reloads the group panels only when panel_c no longer
-                        ' matches cupo_activo.
-                        panel_c = cupo_activo
+                        ' Copy taken before the insert. The insert receives cupo_inscribe, and the
+                        ' comparison after it reloads the group panels only when cupo_inscribe no
+                        ' longer matches cupo_activo.
+                        cupo_inscribe = cupo_activo
                         Dim objeto_cal_oportunidad As CCalcularNoOportunidad
                         Dim objeto_valida_inscri As CValidaInscripcionTaller = New CValidaInscripcionTaller(My.Settings.Meztli)
                         Dim bandera_valida_inscripcion As Boolean = False
-                        Dim panel_valida As CUPOS
+                        Dim cupo_valida As CUPOS
 
                         If Not clave_matxtrelacion = "" Then
 
                             bandera_valida_inscripcion =
                             objeto_valida_inscri.Valida_Inscripcion_Taller(clave_matxtrelacion, clave_carrera,
-                                                                            clave_gpo_equivalente, ciclo_inscripcion,
-                                                                            periodo_inscripcion, clave_unica, plan, panel_valida,
+                                                                            rpe_profesor, ciclo_inscripcion,
+                                                                            periodo_inscripcion, clave_unica, plan, cupo_valida,
                                                                             True, False, "", clave_grado, nivel)
                         Else
 
 
                             bandera_valida_inscripcion =
                             objeto_valida_inscri.Valida_Inscripcion_Taller(clave_materia, clave_carrera,
-                                                                            clave_gpo_equivalente, ciclo_inscripcion,
-                                                                            periodo_inscripcion, clave_unica, plan, panel_valida,
+                                                                            rpe_profesor, ciclo_inscripcion,
+                                                                            periodo_inscripcion, clave_unica, plan, cupo_valida,
                                                                             True, False, "", clave_grado, nivel)
 
                         End If
@@ -149,8 +149,8 @@ Partial Public Class F_InscripcionTaller
                                 ' which subject is validated and whose attempt number is computed.
                                 estado = Inserta_Materia_Inscrita_BD(clave_unica, clave_grupo, clave_materia,
                                                      clave_carrera, oportunidad_aux, ciclo_inscripcion, periodo_inscripcion,
-                                                     panel_c, clave_gpo_equivalente, nivel_materia,
-                                                     lacatalogada_disenio, tipo_modalidad,
+                                                     cupo_inscribe, rpe_profesor, nivel_materia,
+                                                     cadena_autoriza, tipo_modalidad,
                                                      1, plan, clave_carrera, lab_generacion.Text, user)
                                 borro = False
                             Else
@@ -159,7 +159,7 @@ Partial Public Class F_InscripcionTaller
                                 objeto_cal_oportunidad.Calcula_Oportunidad_Nueva(oportunidad_aux, solo_oportuni, 0, msg_oportuni, lab_generacion.Text)
                                 estado = Inserta_Materia_Inscrita_BD(clave_unica, clave_grupo, clave_materia,
                                                      clave_carrera, oportunidad_aux, ciclo_inscripcion, periodo_inscripcion,
-                                                     panel_c, clave_gpo_equivalente, nivel_materia, lacatalogada_disenio, tipo_modalidad,
+                                                     cupo_inscribe, rpe_profesor, nivel_materia, cadena_autoriza, tipo_modalidad,
                                                      1, plan, clave_carrera, lab_generacion.Text, user)
                                 borro = False
                             End If
@@ -168,8 +168,8 @@ Partial Public Class F_InscripcionTaller
                             If estado = EDO_CONSULTA_BD.CORRECTO Then
                                 Muestra_Datos_Alumno(False, Nothing)
                             End If
-                            If Not panel_c = cupo_activo Then
-                                cupo_activo = panel_c
+                            If Not cupo_inscribe = cupo_activo Then
+                                cupo_activo = cupo_inscribe
                                 lista_gruposxnivel = Regresa_Lista_Grupos_TallerxNivel(nivel_taller,
                                                                                              Consulta_Talleres_BD(clave_carrera, ciclo_inscripcion, periodo_inscripcion))
                                 If Not (lista_gruposxnivel Is Nothing) AndAlso lista_gruposxnivel.Count > 0 Then
@@ -182,7 +182,7 @@ Partial Public Class F_InscripcionTaller
                                     End If
                                 Else
                                     'NO HAY GRUPOS NO HAY CUPO
-                                    MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerAragibo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerArabigo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     ' Repaints the form after the modal message box closes, before
                                     ' more work runs on the UI thread.
                                     Update()
@@ -200,13 +200,13 @@ Partial Public Class F_InscripcionTaller
                         If mat_republicar Then
                             'MARCAMOS SU MATERIA A REPUBLICAR
                             'BORRA  DEL CUPO
-                            Dim solo_cve_mat = "", solo_cve_grupo = "", solo_cve_catalogada = ""
+                            Dim solo_cve_mat = "", solo_cve_grupo = "", solo_rpe_profesor = ""
                             Dim panel_borr As CUPOS = cupo_activo
 
-                            ' nombre_crtl names the control of the enrollment the validator
+                            ' nombre_ctrl names the control of the enrollment the validator
                             ' returned. It is parsed the same way as the clicked button's name,
                             ' and a parse failure is reported as an inscription error.
-                            If Regresa_Datos_Materia(nombre_crtl, solo_cve_mat, solo_cve_grupo, solo_cve_catalogada, nivel_materia) Then
+                            If Regresa_Datos_Materia(nombre_ctrl, solo_cve_mat, solo_cve_grupo, solo_rpe_profesor, nivel_materia) Then
                                 If Elimina_Materia_Inscrita_BD(clave_unica, solo_cve_mat, solo_cve_grupo,
                                                      ciclo_inscripcion, periodo_inscripcion, clave_carrera,
                                                      nivel_materia, plan, lab_generacion.Text) = EDO_CONSULTA_BD.CORRECTO Then
@@ -229,42 +229,42 @@ Partial Public Class F_InscripcionTaller
                             ' son laboratorios
                             Dim objeto_valida_inscri As CValidaInscripcionTaller = New CValidaInscripcionTaller(My.Settings.Meztli)
                             Dim bandera_valida_inscripcion As Boolean = False
-                            Dim panel_valida As CUPOS
+                            Dim cupo_valida As CUPOS
 
                             If Not clave_matxtrelacion = "" Then
 
                                 bandera_valida_inscripcion =
                                 objeto_valida_inscri.Valida_Inscripcion_Taller(clave_matxtrelacion, clave_carrera,
-                                                                                clave_gpo_equivalente, ciclo_inscripcion,
-                                                                                periodo_inscripcion, clave_unica, plan, panel_valida, True, False, "", clave_grado, nivel)
+                                                                                rpe_profesor, ciclo_inscripcion,
+                                                                                periodo_inscripcion, clave_unica, plan, cupo_valida, True, False, "", clave_grado, nivel)
                             Else
 
 
                                 bandera_valida_inscripcion =
                                 objeto_valida_inscri.Valida_Inscripcion_Taller(clave_materia, clave_carrera,
-                                                                                clave_gpo_equivalente, ciclo_inscripcion,
-                                                                                periodo_inscripcion, clave_unica, plan, panel_valida, True, False, "", clave_grado, nivel)
+                                                                                rpe_profesor, ciclo_inscripcion,
+                                                                                periodo_inscripcion, clave_unica, plan, cupo_valida, True, False, "", clave_grado, nivel)
 
                             End If
 
                             If bandera_valida_inscripcion Then
-                                Dim materia_a_actualizar As String = "", gpo_a_actualizar As String = "", cve_tals As String = ""
-                                Dim panel_act As CUPOS = cupo_activo
+                                Dim materia_a_actualizar As String = "", gpo_a_actualizar As String = "", rpe_a_actualizar As String = ""
+                                Dim cupo_actualiza As CUPOS = cupo_activo
 
-                                If Regresa_Datos_Materia(nombre_crtl, materia_a_actualizar, gpo_a_actualizar, cve_tals, nivel_materia) Then
+                                If Regresa_Datos_Materia(nombre_ctrl, materia_a_actualizar, gpo_a_actualizar, rpe_a_actualizar, nivel_materia) Then
                                     ' Receives the clicked group's keys and, separately, the keys
-                                    ' parsed from nombre_crtl. Both the new and the existing
+                                    ' parsed from nombre_ctrl. Both the new and the existing
                                     ' enrollment are identified in one call.
                                     estado = Actualiza_Materia_Inscrita_BD(clave_unica, clave_grupo, clave_materia, clave_carrera, ciclo_inscripcion,
-                                                                           periodo_inscripcion, panel_act, clave_gpo_equivalente, nivel_materia, gpo_a_actualizar,
-                                                                           materia_a_actualizar, cve_tals, plan, clave_carrera, lab_generacion.Text)
+                                                                           periodo_inscripcion, cupo_actualiza, rpe_profesor, nivel_materia, gpo_a_actualizar,
+                                                                           materia_a_actualizar, rpe_a_actualizar, plan, clave_carrera, lab_generacion.Text)
                                     If estado = EDO_CONSULTA_BD.CORRECTO Then
                                         Muestra_Datos_Alumno(False, Nothing)
                                     End If
                                     ' Same change test as the direct path: panels are reloaded
-                                    ' here only when the update replaced panel_act.
-                                    If Not panel_act = cupo_activo Then
-                                        cupo_activo = panel_act
+                                    ' here only when the update replaced cupo_actualiza.
+                                    If Not cupo_actualiza = cupo_activo Then
+                                        cupo_activo = cupo_actualiza
                                         lista_gruposxnivel = Regresa_Lista_Grupos_TallerxNivel(nivel_taller,
                                                                                      Consulta_Talleres_BD(clave_carrera, ciclo_inscripcion, periodo_inscripcion))
                                         If Not (lista_gruposxnivel Is Nothing) AndAlso lista_gruposxnivel.Count > 0 Then
@@ -276,7 +276,7 @@ Partial Public Class F_InscripcionTaller
 
                                         Else
                                             'NO HAY GRUPOS NO HAY CUPO
-                                            MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerAragibo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                            MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerArabigo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             Update()
                                         End If
                                     End If
@@ -308,7 +308,7 @@ Partial Public Class F_InscripcionTaller
                             lab_esperar.Refresh()
                         End If
                     Else
-                        MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerAragibo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerArabigo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Update()
                     End If
 

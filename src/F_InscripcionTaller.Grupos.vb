@@ -262,8 +262,8 @@ Partial Public Class F_InscripcionTaller
                 lv.ForeColor = Color.DarkGray
             End If
         End If
-        ' Every generated list shares the Click handler on MouseDown.
-        AddHandler lv.MouseDown, AddressOf Click
+        ' Every generated list shares the Click_Grupo handler on MouseDown.
+        AddHandler lv.MouseDown, AddressOf Click_Grupo
         Return lv
     End Function
 
@@ -379,7 +379,7 @@ Partial Public Class F_InscripcionTaller
 
 
     Private Function Calcular_Periodo_PreInscripcion_Valido(ByVal fecha As Date, ByRef ciclo_inscripcion As String, ByRef periodo_inscripcion As String, ByRef ciclo_actual As String, ByRef periodo_actual As String, ByRef mostrar_mensaje As Boolean) As Boolean
-        Dim posicion_guion As Int32
+        Dim segundo_anio As Int32
         ' The current cycle and period start empty so a caller never keeps values from an earlier
         ' call.
         ciclo_actual = ""
@@ -398,8 +398,8 @@ Partial Public Class F_InscripcionTaller
                     ' Characters 5 to 8 of a 9-character cycle written as AAAA-BBBB are its second
                     ' year, so "1234-1235" yields the next cycle "1235-1236". A cycle shorter than
                     ' 9 characters throws here.
-                    posicion_guion = CType(ciclo_actual.Substring(5, 4), Int32)
-                    ciclo_inscripcion = CType(posicion_guion, String) + "-" + CType((posicion_guion + 1), String)
+                    segundo_anio = CType(ciclo_actual.Substring(5, 4), Int32)
+                    ciclo_inscripcion = CType(segundo_anio, String) + "-" + CType((segundo_anio + 1), String)
                 End If
                 Return True
             End If

@@ -95,7 +95,7 @@ Partial Public Class F_InscripcionTaller
             Else
 
                 lab_nombre_carrera.Refresh()
-                lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
+                lab_nivel_taller.Text = RegresaNivelTallerArabigo(nivel_taller, clave_carrera)
                 lab_nivel_taller.Refresh()
                 lab_nivel_taller.Refresh()
 
@@ -178,11 +178,11 @@ Partial Public Class F_InscripcionTaller
                         Else
 
                             If (clave_carrera = "001") Then
-                                MessageBox.Show("NO Existen Grupos para el Taller: " + RegresaNivelTallerAragibo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                MessageBox.Show("NO Existen Grupos para el Taller: " + RegresaNivelTallerArabigo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                             Else
 
-                                MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerAragibo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerArabigo(nivel_taller, clave_carrera), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                             End If
 

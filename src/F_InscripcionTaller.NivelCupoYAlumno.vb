@@ -33,7 +33,7 @@ Partial Public Class F_InscripcionTaller
                 Dim nivel_anterior As NIVELES = Me.nivel_taller
                 'Asigna el Nuevo Nivel
                 Me.nivel_taller = nivel_seleccionado
-                lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
+                lab_nivel_taller.Text = RegresaNivelTallerArabigo(nivel_taller, clave_carrera)
                 lab_nivel_taller.Refresh()
 
                 'Actualiza etiqueta de nivel de taller
@@ -79,10 +79,10 @@ Partial Public Class F_InscripcionTaller
 
                     Else
                         If clave_carrera = "001" Then
-                            MessageBox.Show("NO Existen Grupos para el Taller: " & RegresaNivelTallerAragibo(nivel_taller, clave_carrera), _
+                            MessageBox.Show("NO Existen Grupos para el Taller: " & RegresaNivelTallerArabigo(nivel_taller, clave_carrera), _
                             "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
-                            MessageBox.Show("NO Existen Grupos para el Nivel: " & RegresaNivelTallerAragibo(nivel_taller, clave_carrera), _
+                            MessageBox.Show("NO Existen Grupos para el Nivel: " & RegresaNivelTallerArabigo(nivel_taller, clave_carrera), _
                             "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
 
@@ -92,7 +92,7 @@ Partial Public Class F_InscripcionTaller
                     ' Without the quota of the new level, the level and its label go back to the
                     ' previous one, which the panels still show.
                     Me.nivel_taller = nivel_anterior
-                    lab_nivel_taller.Text = RegresaNivelTallerAragibo(nivel_taller, clave_carrera)
+                    lab_nivel_taller.Text = RegresaNivelTallerArabigo(nivel_taller, clave_carrera)
                     MessageBox.Show("Ocurrió un error al consultar la BD, NO se cambió el NIVEL", _
                     "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
@@ -157,7 +157,7 @@ Partial Public Class F_InscripcionTaller
                                 Exit Sub
                             End If
                         Else
-                            MessageBox.Show("NO Existen Grupos para el Nivel: " & RegresaNivelTallerAragibo(nivel_taller, clave_carrera), _
+                            MessageBox.Show("NO Existen Grupos para el Nivel: " & RegresaNivelTallerArabigo(nivel_taller, clave_carrera), _
                             "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                             Me.Update()

@@ -33,7 +33,7 @@ Partial Public Class F_InscripcionTaller
         Dim tlp_agregar_header As TableLayoutPanel
 
         Dim cont_grupos As Short = 0
-        Dim faltantes As Short = -1
+        Dim hay_alumnos_inscritos As Short = -1
         Dim cupo_gpo As Short = 0
         Dim grupo As New GRUPOS
         Dim dt_inscritos As DataTable = Nothing
@@ -55,14 +55,14 @@ Partial Public Class F_InscripcionTaller
         ' OverflowException above 32767 groups.
         For j As Short = 0 To CShort(lista_gruposxnivel.Count - 1) Step 1
             grupo = lista_gruposxnivel(j)
-            dt_inscritos = Consulta_Grupos_Taller_Inscritos_BD(grupo.clave_materia, ciclo_inscripcion, periodo_inscripcion, grupo.clave_grupo, faltantes, plan, clave_carrera)
+            dt_inscritos = Consulta_Grupos_Taller_Inscritos_BD(grupo.clave_materia, ciclo_inscripcion, periodo_inscripcion, grupo.clave_grupo, hay_alumnos_inscritos, plan, clave_carrera)
             ' A table with flag 1 is kept. No table with flag 0 is taken as a group with nobody
             ' enrolled. Any other result aborts the build and leaves the cards made so far in
             ' place.
-            If dt_inscritos IsNot Nothing And faltantes = 1 Then
+            If dt_inscritos IsNot Nothing And hay_alumnos_inscritos = 1 Then
                 Me.DS_Inscritos.Tables.Add(dt_inscritos)
             Else
-                If dt_inscritos Is Nothing And faltantes = 0 Then
+                If dt_inscritos Is Nothing And hay_alumnos_inscritos = 0 Then
                 Else
                     MessageBox.Show("Ocurrió un error al consultar los grupos", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Me.Update()
@@ -131,9 +131,9 @@ Partial Public Class F_InscripcionTaller
                     CType(CType(control_, TableLayoutPanel).GetControlFromPosition(0, 2), ListView).Name = grupo.clave_materia & "_" & grupo.clave_grupo & "_" & CStr(grupo.rpe_profesor) & "_" & grupo.nivel.ToString
 
                     ' AddHandler does not check for an existing subscription. A second call with
-                    ' cargar_inicio True makes Click run twice per press on the designer card.
+                    ' cargar_inicio True makes Click_Grupo run twice per press on the designer card.
                     If cargar_inicio Then
-                        AddHandler CType(CType(control_, TableLayoutPanel).GetControlFromPosition(0, 2), ListView).MouseDown, AddressOf Click
+                        AddHandler CType(CType(control_, TableLayoutPanel).GetControlFromPosition(0, 2), ListView).MouseDown, AddressOf Click_Grupo
 
                     Else
 
@@ -172,7 +172,7 @@ Partial Public Class F_InscripcionTaller
         Dim cont_grupos As Short = 0
         Dim dt_inscritos As DataTable
         Dim grupo As New GRUPOS
-        Dim faltantes As Short = -1
+        Dim hay_alumnos_inscritos As Short = -1
         Dim cupo_gpo As Short = 0
         dt_inscritos = Nothing
 
@@ -187,11 +187,11 @@ Partial Public Class F_InscripcionTaller
         End If
         For j As Short = 0 To CShort(lista_gruposxnivel.Count - 1) Step 1
             grupo = lista_gruposxnivel(j)
-            dt_inscritos = Consulta_Grupos_Taller_Inscritos_BD(grupo.clave_materia, ciclo_inscripcion, periodo_inscripcion, grupo.clave_grupo, faltantes, plan, clave_carrera)
-            If dt_inscritos IsNot Nothing And faltantes = 1 Then
+            dt_inscritos = Consulta_Grupos_Taller_Inscritos_BD(grupo.clave_materia, ciclo_inscripcion, periodo_inscripcion, grupo.clave_grupo, hay_alumnos_inscritos, plan, clave_carrera)
+            If dt_inscritos IsNot Nothing And hay_alumnos_inscritos = 1 Then
                 Me.DS_Inscritos.Tables.Add(dt_inscritos)
             Else
-                If dt_inscritos Is Nothing And faltantes = 0 Then
+                If dt_inscritos Is Nothing And hay_alumnos_inscritos = 0 Then
                 Else
                     MessageBox.Show("Ocurrió un error al consultar los Grupos", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Me.Update()
@@ -227,17 +227,17 @@ Partial Public Class F_InscripcionTaller
         Dim new_columstyle0 As New ColumnStyle(Me.TableLayoutPanel1.ColumnStyles(0).SizeType, Me.TableLayoutPanel1.ColumnStyles(0).Width)
         new_tlp_header.ColumnStyles.Add(new_columstyle0)
 
-        Dim new_rowswtyle0 As New RowStyle(Me.TableLayoutPanel1.RowStyles(0).SizeType, Me.TableLayoutPanel1.RowStyles(0).Height)
-        new_tlp_header.RowStyles.Add(new_rowswtyle0)
+        Dim new_rowstyle0 As New RowStyle(Me.TableLayoutPanel1.RowStyles(0).SizeType, Me.TableLayoutPanel1.RowStyles(0).Height)
+        new_tlp_header.RowStyles.Add(new_rowstyle0)
 
-        Dim new_rowswtyle1 As New RowStyle(Me.TableLayoutPanel1.RowStyles(1).SizeType, Me.TableLayoutPanel1.RowStyles(1).Height)
-        new_tlp_header.RowStyles.Add(new_rowswtyle1)
+        Dim new_rowstyle1 As New RowStyle(Me.TableLayoutPanel1.RowStyles(1).SizeType, Me.TableLayoutPanel1.RowStyles(1).Height)
+        new_tlp_header.RowStyles.Add(new_rowstyle1)
 
-        Dim new_rowswtyle2 As New RowStyle(Me.TableLayoutPanel1.RowStyles(2).SizeType, Me.TableLayoutPanel1.RowStyles(2).Height)
-        new_tlp_header.RowStyles.Add(new_rowswtyle2)
+        Dim new_rowstyle2 As New RowStyle(Me.TableLayoutPanel1.RowStyles(2).SizeType, Me.TableLayoutPanel1.RowStyles(2).Height)
+        new_tlp_header.RowStyles.Add(new_rowstyle2)
 
-        Dim new_rowswtyle3 As New RowStyle(Me.TableLayoutPanel1.RowStyles(3).SizeType, Me.TableLayoutPanel1.RowStyles(3).Height)
-        new_tlp_header.RowStyles.Add(new_rowswtyle3)
+        Dim new_rowstyle3 As New RowStyle(Me.TableLayoutPanel1.RowStyles(3).SizeType, Me.TableLayoutPanel1.RowStyles(3).Height)
+        new_tlp_header.RowStyles.Add(new_rowstyle3)
 
         Dim new_tlp_titulos As New TableLayoutPanel
         new_tlp_titulos.Size = Me.TableLayoutPanel4.Size
@@ -252,8 +252,8 @@ Partial Public Class F_InscripcionTaller
         new_tlp_titulos.ColumnStyles.Add(new_columstyle0_header)
         Dim new_columstyle1_header As New ColumnStyle(Me.TableLayoutPanel4.ColumnStyles(1).SizeType, Me.TableLayoutPanel4.ColumnStyles(1).Width)
         new_tlp_titulos.ColumnStyles.Add(new_columstyle1_header)
-        Dim new_rowswtyle_header As New RowStyle(Me.TableLayoutPanel4.RowStyles(0).SizeType, Me.TableLayoutPanel4.RowStyles(0).Height)
-        new_tlp_titulos.RowStyles.Add(new_rowswtyle_header)
+        Dim new_rowstyle_header As New RowStyle(Me.TableLayoutPanel4.RowStyles(0).SizeType, Me.TableLayoutPanel4.RowStyles(0).Height)
+        new_tlp_titulos.RowStyles.Add(new_rowstyle_header)
 
 
         'Crear PictureBox# 

@@ -305,7 +305,7 @@ Partial Public Class F_InscripcionTaller
     ''' get Roman numerals, but IX and INTERDISCIPLINARIO are not listed for them and come back as
     ''' "0".
     ''' </summary>
-    Private Function RegresaNivelTallerAragibo(ByVal nivel_taller As NIVELES, ByVal carrera As String) As String
+    Private Function RegresaNivelTallerArabigo(ByVal nivel_taller As NIVELES, ByVal carrera As String) As String
         If (carrera = "001") Then
             Me.lab_nivel_taller.Location = New System.Drawing.Point(550, 106)
             Select Case (nivel_taller)
@@ -372,21 +372,21 @@ Partial Public Class F_InscripcionTaller
         Dim instruccion_SQL_Select As String
         Dim dt_resultado_inscribe_en_mapa As DataTable = New DataTable
         Dim sqlconexion As SqlClient.SqlConnection = New SqlClient.SqlConnection(My.Settings.Meztli)
-        Dim da_seriaciones_nuevas As SqlDataAdapter
+        Dim da_inscribe_en_mapa As SqlDataAdapter
 
         instruccion_SQL_Select = " select inscribe_en_mapa from InscripcionTalleresxMapaxCarrera where clave_carrera = @clave_carrera" _
             & " and clave_ciclo_escolar = @clave_ciclo_escolar" _
             & " and periodo = @periodo"
 
-        da_seriaciones_nuevas = New SqlDataAdapter(instruccion_SQL_Select, sqlconexion)
-        da_seriaciones_nuevas.SelectCommand.CommandType = CommandType.Text
-        da_seriaciones_nuevas.SelectCommand.Parameters.AddWithValue("@clave_carrera", If(carrera, ""))
-        da_seriaciones_nuevas.SelectCommand.Parameters.AddWithValue("@clave_ciclo_escolar", If(ciclo, ""))
-        da_seriaciones_nuevas.SelectCommand.Parameters.AddWithValue("@periodo", If(periodo, ""))
+        da_inscribe_en_mapa = New SqlDataAdapter(instruccion_SQL_Select, sqlconexion)
+        da_inscribe_en_mapa.SelectCommand.CommandType = CommandType.Text
+        da_inscribe_en_mapa.SelectCommand.Parameters.AddWithValue("@clave_carrera", If(carrera, ""))
+        da_inscribe_en_mapa.SelectCommand.Parameters.AddWithValue("@clave_ciclo_escolar", If(ciclo, ""))
+        da_inscribe_en_mapa.SelectCommand.Parameters.AddWithValue("@periodo", If(periodo, ""))
         Try
             sqlconexion.Open()
-            da_seriaciones_nuevas.Fill(dt_resultado_inscribe_en_mapa)
-            da_seriaciones_nuevas.Dispose()
+            da_inscribe_en_mapa.Fill(dt_resultado_inscribe_en_mapa)
+            da_inscribe_en_mapa.Dispose()
             sqlconexion.Close()
             If (Not dt_resultado_inscribe_en_mapa Is Nothing AndAlso dt_resultado_inscribe_en_mapa.Rows.Count > 0) Then
                 Return CType(dt_resultado_inscribe_en_mapa.Rows(0).Item("inscribe_en_mapa"), Short)
@@ -399,7 +399,7 @@ Partial Public Class F_InscripcionTaller
         If (sqlconexion.State = ConnectionState.Open) Then
             sqlconexion.Close()
         End If
-        da_seriaciones_nuevas.Dispose()
+        da_inscribe_en_mapa.Dispose()
         Return -1
     End Function
 
@@ -567,7 +567,7 @@ Partial Public Class F_InscripcionTaller
 
                         End If
                     Else
-                        MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerAragibo(nivel_taller, Me.clave_carrera), "ERROR", _
+                        MessageBox.Show("NO Existen Grupos para el Nivel: " + RegresaNivelTallerArabigo(nivel_taller, Me.clave_carrera), "ERROR", _
                              MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Me.Update()
 
@@ -606,7 +606,7 @@ Partial Public Class F_InscripcionTaller
     ''' <remarks>
     ''' No aplica la oportunidad
     ''' </remarks>
-    Private Sub Cacular_Numero_Oportunidad(ByVal clave_unica As String, ByVal clave_materia As String, ByVal ciclo As String, ByVal periodo As String, _
+    Private Sub Calcular_Numero_Oportunidad(ByVal clave_unica As String, ByVal clave_materia As String, ByVal ciclo As String, ByVal periodo As String, _
                                                          ByVal cadena_conexion As String, ByVal clave_tipo_examen As Short, ByVal carrera As String, ByVal plan As Short, _
                                                          ByRef oportunidad_insertar As Short, ByRef tipo_examen_insertar As Short, _
                                                          ByVal insertar_kardex As Boolean)
