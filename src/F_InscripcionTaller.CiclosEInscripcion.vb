@@ -541,13 +541,10 @@ Partial Public Class F_InscripcionTaller
     ''' </summary>
     Private Function Calcular_NumeroOportunidad_Inscripcion(ByVal clave_materia As String, ByVal DT_Kardex As DataTable) As Int16
 
-        Dim clave_Materia_Temp As String = ""
         Dim numero_oportunidad As Int16 = 0
 
         If DT_Kardex IsNot Nothing Then
             For kardex As Int16 = 0 To DT_Kardex.Rows.Count - 1
-
-                clave_Materia_Temp = CStr(DT_Kardex.Rows(kardex).Item("clave_materia"))
 
                 ' The year and month tests are not run for rows of other subjects, and the "A"
                 ' check runs before the attempt number is read, so a passed subject always yields

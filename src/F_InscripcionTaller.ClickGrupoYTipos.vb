@@ -141,7 +141,7 @@ Partial Public Class F_InscripcionTaller
                             If Not clave_matxtrelacion = "" Then
                                 'SABEMOS QUE ES MODALIDAD EN LINIA O ES MATERIA QUE SE INSCRIBE POR EQUIVALENCIA
                                 objeto_cal_oportunidad = New CCalcularNoOportunidad(clave_unica, clave_matxtrelacion, ciclo_inscripcion,
-                                              periodo_inscripcion, My.Settings.Meztli.ToString(), 1, clave_carrera, plan, 0)
+                                              periodo_inscripcion, My.Settings.Meztli, 1, clave_carrera, plan, 0)
                                 ' oportunidad_aux starts at 0 and is the attempt number the insert
                                 ' stores.
                                 objeto_cal_oportunidad.Calcula_Oportunidad_Nueva(oportunidad_aux, solo_oportuni, 0, msg_oportuni, lab_generacion.Text)
@@ -155,7 +155,7 @@ Partial Public Class F_InscripcionTaller
                                 borro = False
                             Else
                                 objeto_cal_oportunidad = New CCalcularNoOportunidad(clave_unica, clave_materia, ciclo_inscripcion,
-                                              periodo_inscripcion, My.Settings.Meztli.ToString(), 1, clave_carrera, plan, 0)
+                                              periodo_inscripcion, My.Settings.Meztli, 1, clave_carrera, plan, 0)
                                 objeto_cal_oportunidad.Calcula_Oportunidad_Nueva(oportunidad_aux, solo_oportuni, 0, msg_oportuni, lab_generacion.Text)
                                 estado = Inserta_Materia_Inscrita_BD(clave_unica, clave_grupo, clave_materia,
                                                      clave_carrera, oportunidad_aux, ciclo_inscripcion, periodo_inscripcion,
@@ -201,7 +201,6 @@ Partial Public Class F_InscripcionTaller
                             'MARCAMOS SU MATERIA A REPUBLICAR
                             'BORRA  DEL CUPO
                             Dim solo_cve_mat = "", solo_cve_grupo = "", solo_rpe_profesor = ""
-                            Dim panel_borr As CUPOS = cupo_activo
 
                             ' nombre_ctrl names the control of the enrollment the validator
                             ' returned. It is parsed the same way as the clicked button's name,

@@ -158,7 +158,6 @@ Partial Public Class F_InscripcionTaller
     'Recibe la tabla de todos los grupos y regresa una lista de grupos filtrando sólo por el nivel que se eligió
     Private Function Regresa_Lista_Grupos_TallerxNivel(ByVal nivel_taller As Int16, ByVal DT_Grupos As DataTable) As List(Of GRUPOS)
         Dim grupo As New GRUPOS
-        Dim i As Int16 = 0
         Dim bm As Bitmap
         Dim se_repitio As Boolean
         Dim g As GRUPOS
@@ -189,7 +188,6 @@ Partial Public Class F_InscripcionTaller
                     If DT_Grupos.Rows(posicion).Item("fotografia") Is System.DBNull.Value Then
                         grupo = New GRUPOS(CType(DT_Grupos.Rows(posicion).Item("clave_materia"), String), CType(DT_Grupos.Rows(posicion).Item("nombre"), String), CType(DT_Grupos.Rows(posicion).Item("clave_grupo"), String), CType(DT_Grupos.Rows(posicion).Item("rpe_profesor"), Int32), CType(DT_Grupos.Rows(posicion).Item("salon"), String), CType(DT_Grupos.Rows(posicion).Item("capacidad"), Int16), CType(DT_Grupos.Rows(posicion).Item("nombre_profesor"), String), CType(DT_Grupos.Rows(posicion).Item("nivel_materia"), Int16), CType(DT_Grupos.Rows(posicion).Item("capacidad_intermedia"), Int16), My.Resources.nfoto)
                     Else
-                        bm = Nothing
                         bm = Carga_Imagen_Bitmap(DT_Grupos.Rows(posicion))
                         If bm IsNot Nothing Then
                             grupo = New GRUPOS(CType(DT_Grupos.Rows(posicion).Item("clave_materia"), String), CType(DT_Grupos.Rows(posicion).Item("nombre"), String), CType(DT_Grupos.Rows(posicion).Item("clave_grupo"), String), CType(DT_Grupos.Rows(posicion).Item("rpe_profesor"), Int32), CType(DT_Grupos.Rows(posicion).Item("salon"), String), CType(DT_Grupos.Rows(posicion).Item("capacidad"), Int16), CType(DT_Grupos.Rows(posicion).Item("nombre_profesor"), String), CType(DT_Grupos.Rows(posicion).Item("nivel_materia"), Int16), CType(DT_Grupos.Rows(posicion).Item("capacidad_intermedia"), Int16), bm)
@@ -212,9 +210,6 @@ Partial Public Class F_InscripcionTaller
                         ' own.
                         se_repitio = False
 
-                    End If
-                    If i = 0 Then
-                        i += 1
                     End If
                 End If
 
@@ -274,14 +269,14 @@ Partial Public Class F_InscripcionTaller
     End Sub
 
     Private Function Regresa_Datos_Materia(ByVal cadena As String, ByRef clave_materia As String, ByRef clave_grupo As String, ByRef rpe_profesor As String, ByRef nivel As String) As Boolean
-        Dim posicion As String = ""
+        Dim posicion As Integer
         Try
             ' Parses a list name of the form materia_GGG_rpe_nivel, where the group is exactly 3
             ' characters and the subject key holds no "_". Example: "1234_A01_5678_2" gives index
             ' 4, group "A01" at 5, rpe from 9 with length 13 - 9 = 4 giving "5678", and level "2".
             ' A name without "_" throws here and the function returns False, possibly with some
             ' ByRef outputs already set.
-            posicion = CType(cadena.IndexOf("_"c, 0), String)
+            posicion = cadena.IndexOf("_"c, 0)
             clave_materia = cadena.Substring(0, posicion)
             clave_grupo = cadena.Substring((posicion + 1), 3)
             rpe_profesor = cadena.Substring(((posicion + 1) + 3) + 1, cadena.LastIndexOf("_") - (((posicion + 1) + 3) + 1))
@@ -363,10 +358,8 @@ Partial Public Class F_InscripcionTaller
     'Función que determina si la materia está pasada o no en el kárdex
     Private Function Esta_Pasada_Materia_Kardex(ByVal clave_materia As String, ByVal DT_Kardex As DataTable) As Boolean
         'Buscamos si la materia está pasada
-        Dim cve As String = ""
         If DT_Kardex IsNot Nothing Then
             For pos_kar As Int16 = 0 To DT_Kardex.Rows.Count - 1
-                cve = CType(DT_Kardex.Rows(pos_kar).Item("clave_materia"), String)
                 ' A subject counts as passed when any of its rows has status "A". Repeated rows
                 ' for the same subject do not change the result.
                 If DT_Kardex.Rows(pos_kar).Item("clave_materia") = clave_materia AndAlso CType(DT_Kardex.Rows(pos_kar).Item("estado_materia"), String) = "A" Then

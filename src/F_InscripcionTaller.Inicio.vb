@@ -111,7 +111,7 @@ Partial Public Class F_InscripcionTaller
                 End If
 
                 'conexion bd se toma del archivo de configuración
-                sqlconexion = New SqlClient.SqlConnection(My.Settings.Meztli.ToString())
+                sqlconexion = New SqlClient.SqlConnection(My.Settings.Meztli)
 
 
                 ' Starts True so the period message shows unless the check sets it to False.

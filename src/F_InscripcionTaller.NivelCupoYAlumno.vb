@@ -19,7 +19,7 @@ Partial Public Class F_InscripcionTaller
 
             ' The wait message is shown even when the dialog is cancelled; the tail after the loop
             ' hides it again.
-            Me.lab_esperar.Text = Me.ACTUALIZANDO
+            Me.lab_esperar.Text = ACTUALIZANDO
             Me.lab_esperar.Visible = True
             Me.lab_esperar.Refresh()
 
@@ -385,7 +385,7 @@ Partial Public Class F_InscripcionTaller
             GetControlFromPosition(0, 7), Label).Text = row.Item("carrera")
 
 
-            If fotografia_alumno IsNot Nothing = True Then
+            If fotografia_alumno IsNot Nothing Then
                 fotografia_alumno.Dispose()
                 fotografia_alumno = Nothing
             End If
@@ -394,7 +394,7 @@ Partial Public Class F_InscripcionTaller
 
                 fotografia_alumno = Carga_Imagen_Bitmap(row)
 
-                If fotografia_alumno IsNot Nothing = True Then
+                If fotografia_alumno IsNot Nothing Then
 
                     CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
                                       TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image = fotografia_alumno
@@ -424,7 +424,7 @@ Partial Public Class F_InscripcionTaller
             CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 7), Label).Text = "?"
 
-            If fotografia_alumno IsNot Nothing = True Then
+            If fotografia_alumno IsNot Nothing Then
                 fotografia_alumno.Dispose()
                 fotografia_alumno = Nothing
             End If
@@ -456,7 +456,7 @@ Partial Public Class F_InscripcionTaller
                 ' from 9:00 on the assigned day. hora_inscripcion must contain a "." or Substring
                 ' gets a length of -1 and throws.
                 If Date.Now.Hour >= CDbl(CStr(DT.Rows(0).Item("hora_inscripcion")).Substring(0,
-                         CStr(DT.Rows(0).Item("hora_inscripcion")).ToString.IndexOf("."))) Then
+                         CStr(DT.Rows(0).Item("hora_inscripcion")).IndexOf("."))) Then
 
                     Return True
                 Else
@@ -519,7 +519,7 @@ Partial Public Class F_InscripcionTaller
                     ' lab_generacion shows "?" until a student is displayed, and Val reads it as 0.
                     ' plan is whatever the last displayed student set, and 0 before any student
                     ' was shown.
-                    alerta_alumno_dt = Consulta_Alumno2_BD(clave_unica, sqlconexion, (Me.ciclo_inscripcion),
+                    alerta_alumno_dt = Consulta_Alumno2_BD(clave_unica, sqlconexion, Me.ciclo_inscripcion,
                                                 Me.periodo_inscripcion, CShort(Val(Me.lab_generacion.Text)), plan,
                                                 clave_carrera)
 
@@ -646,7 +646,7 @@ Partial Public Class F_InscripcionTaller
 
         Catch ex As Exception
 
-            MessageBox.Show(ex.Message.ToString + "Ocurrió una excepción al consultar datos", _
+            MessageBox.Show(ex.Message + "Ocurrió una excepción al consultar datos", _
                             "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Me.Update()
@@ -726,8 +726,7 @@ Partial Public Class F_InscripcionTaller
     Private Function EsNumerico(ByVal clave_unica As String) As Boolean
 
         For i As Integer = 0 To clave_unica.Length - 1
-            Dim CHR As Char = clave_unica(i)
-            If Not IsNumeric(CHR) Then
+            If Not IsNumeric(clave_unica(i)) Then
                 Me.Muestra_Datos_Alumno(False, Nothing)
                 MessageBox.Show(" ¡ LA CLAVE UNICA SOLO LLEVA NUMEROS !",
                                               "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)

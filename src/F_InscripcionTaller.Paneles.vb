@@ -15,30 +15,14 @@ Partial Public Class F_InscripcionTaller
         Me.panel_principal.Update()
         ' Places one card per group, reusing the designer card and creating the rest. It must run
         ' before Actualiza_Inscritos_PanelesxGrupos, which only updates cards it finds by name.
-        Dim sred_colors As New List(Of String)
-        sred_colors.Add("#80FF0000")
-        sred_colors.Add("#80FF8080")
-        sred_colors.Add("#80FFCB7B")
-        sred_colors.Add("#80D9CA18")
-        sred_colors.Add("#8029D995")
-        sred_colors.Add("#80296CD9")
-        sred_colors.Add("#8089BBC4")
-        sred_colors.Add("#80DACADA")
-
-        Dim columnas_maximas As Short = 6
-
         Dim cont_paneles_colum As Short = 1
         Dim cont_paneles_ren As Short = 0
         Dim renglones_tlp = 2
-        Dim tlp_agregar_header As TableLayoutPanel
-
-        Dim cont_grupos As Short = 0
         Dim hay_alumnos_inscritos As Short = -1
         Dim cupo_gpo As Short = 0
         Dim grupo As New GRUPOS
         Dim dt_inscritos As DataTable = Nothing
         Dim control_ As Control
-        Dim color_ As Color
         ' The DataSet is disposed and recreated on every pass, so no tables carry over from an
         ' earlier pass. Within one pass, Tables.Add throws if two tables share the same non-empty
         ' TableName.
@@ -169,7 +153,6 @@ Partial Public Class F_InscripcionTaller
     ''' no card in the initial build is queried but not shown.
     ''' </summary>
     Private Function Actualiza_Inscritos_PanelesxGrupos(ByVal lista_gruposxnivel As List(Of GRUPOS)) As Boolean
-        Dim cont_grupos As Short = 0
         Dim dt_inscritos As DataTable
         Dim grupo As New GRUPOS
         Dim hay_alumnos_inscritos As Short = -1
@@ -313,9 +296,10 @@ Partial Public Class F_InscripcionTaller
                     ' Nothing and are skipped.
                     If CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel) IsNot Nothing Then
                         ' The ListView name is the only link between a group and its card. It is
-                        ' built as materia_grupo_rpe_nivel here and at 129, 140 and 203, and all
-                        ' four must stay identical. For example, materia "T01", grupo "3", rpe
-                        ' 1234 and nivel 2 give "T01_3_1234_2".
+                        ' built as materia_grupo_rpe_nivel here, twice in
+                        ' Ajustar_Numero_PanelesxGrupos_inicial and once in Crea_Paneles_Nuevos,
+                        ' and all four must stay identical. For example, materia "T01", grupo "3",
+                        ' rpe 1234 and nivel 2 give "T01_3_1234_2".
                         If CType(Me.panel_principal.GetControlFromPosition(j, i), TableLayoutPanel).GetControlFromPosition(0, 2).Name = grupo.clave_materia & "_" & grupo.clave_grupo & "_" & CStr(grupo.rpe_profesor) & "_" & grupo.nivel.ToString Then
                             ' ListView.Clear removes the columns as well as the items, so the
                             ' three headers have to be added back before the rows are filled.

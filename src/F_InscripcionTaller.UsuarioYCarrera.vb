@@ -233,27 +233,27 @@ Partial Public Class F_InscripcionTaller
         ' F_Carreras, and cancelling returns False. Only the picker path also assigns
         ' Me.clave_carrera. The fixed accounts set just the ByRef argument.
         If (Me.TIPO_APLICACION <> F_InscripcionTaller.SIAA) Then
-            If (usuario = ARQ.ToString) Then
+            If (usuario = ARQ) Then
                 clave_carrera = "001"
                 nombre = "ARQUITECTURA"
                 Return True
-            ElseIf usuario = GRAF.ToString Then
+            ElseIf usuario = GRAF Then
                 clave_carrera = "002"
                 nombre = "DISEÑO GRÁFICO"
                 Return True
-            ElseIf (usuario = IND.ToString) Then
+            ElseIf (usuario = IND) Then
                 clave_carrera = "003"
                 nombre = "DISEÑO INDUSTRIAL"
                 Return True
-            ElseIf usuario = EDIF.ToString Then
+            ElseIf usuario = EDIF Then
                 clave_carrera = "004"
                 nombre = "EDIFICACIÓN Y ADMINISTRACIÓN DE OBRAS"
                 Return True
-            ElseIf usuario = URB.ToString Then
+            ElseIf usuario = URB Then
                 clave_carrera = "020"
                 nombre = "DISEÑO URBANO Y DEL PAISAJE"
                 Return True
-            ElseIf usuario = RES.ToString Then
+            ElseIf usuario = RES Then
                 clave_carrera = "021"
                 nombre = "CONSERVACIÓN Y RESTAURACIÓN DE BIENES CULTURALES MUEBLES"
                 Return True

@@ -55,16 +55,14 @@ Public Class F_Nivel
             ElseIf cb_niveles.SelectedIndex = 11 Then
                 nivel = NIVELES.SOLO_TALLER_X
             Else
-                nivel = cb_niveles.SelectedIndex
-                nivel = nivel + 1
+                nivel = cb_niveles.SelectedIndex + 1
             End If
         Else
             If cb_niveles.SelectedIndex = 8 Then
                 nivel = NIVELES.X
             Else
                 If cb_niveles.SelectedIndex <> 8 Then
-                    nivel = cb_niveles.SelectedIndex
-                    nivel = nivel + 1
+                    nivel = cb_niveles.SelectedIndex + 1
                 End If
             End If
         End If
@@ -84,16 +82,14 @@ Public Class F_Nivel
                     ElseIf cb_niveles.SelectedIndex = 11 Then
                         nivel = NIVELES.SOLO_TALLER_X
                     Else
-                        nivel = cb_niveles.SelectedIndex
-                        nivel = nivel + 1
+                        nivel = cb_niveles.SelectedIndex + 1
                     End If
                 Else
                     If cb_niveles.SelectedIndex = 8 Then
                         nivel = NIVELES.X
                     Else
                         If cb_niveles.SelectedIndex <> 8 Then
-                            nivel = cb_niveles.SelectedIndex
-                            nivel = nivel + 1
+                            nivel = cb_niveles.SelectedIndex + 1
                         End If
                     End If
                 End If
