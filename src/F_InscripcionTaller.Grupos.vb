@@ -10,9 +10,9 @@ Partial Public Class F_InscripcionTaller
         'Quitamos los controles existentes 
         For fila As Int16 = 0 To panel_principal.RowCount - 1
             For columna As Int16 = 0 To panel_principal.ColumnCount - 1
-                If columna = 0 And fila = 0 Then
+                If columna = COL_DAT_ALU And fila = 0 Then
                     'No los quitamos, esos se originaron por diseño
-                ElseIf columna = 1 And fila = 0 Then
+                ElseIf columna = COL_INI_PANEL And fila = 0 Then
                     ' Cell (1,0) is the designer group panel and is reset rather than disposed.
                     ' Its inner panel at (0,1) holds the photo at (0,0) and a label at (1,0).
                     If CType(CType(panel_principal.GetControlFromPosition(columna, fila), System.Windows.Forms.TableLayoutPanel).GetControlFromPosition(0, 1), System.Windows.Forms.TableLayoutPanel) IsNot Nothing Then
@@ -288,15 +288,15 @@ Partial Public Class F_InscripcionTaller
     End Function
 
     Private Function Busca_Materia_Revalidada(ByVal clave_materia As String, ByRef clave_materia_revalidada As String) As Boolean
-        ' Tables(1) must exist, and indexing a DataSet with fewer than two tables throws. A match
-        ' counts only if the revalidated key also appears as a subject row in that same table, and
-        ' the first match wins.
-        If DS_DatosInscripcion IsNot Nothing AndAlso DS_DatosInscripcion.Tables(1) IsNot Nothing Then
-            For pos_kardex As Int16 = 0 To DS_DatosInscripcion.Tables(1).Rows.Count - 1
-                If DS_DatosInscripcion.Tables(1).Rows(pos_kardex).Item("clave_materia") = clave_materia Then
-                    For pos_equiv As Int16 = 0 To DS_DatosInscripcion.Tables(1).Rows.Count - 1
-                        If DS_DatosInscripcion.Tables(1).Rows(pos_equiv).Item("clave_materia") = DS_DatosInscripcion.Tables(1).Rows(pos_kardex).Item("clave_materia_revalidada") Then
-                            clave_materia_revalidada = DS_DatosInscripcion.Tables(1).Rows(pos_equiv).Item("clave_materia")
+        ' Table MATREVAL (1) must exist, and indexing a DataSet with fewer than two tables throws.
+        ' A match counts only if the revalidated key also appears as a subject row in that same
+        ' table, and the first match wins.
+        If DS_DatosInscripcion IsNot Nothing AndAlso DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL) IsNot Nothing Then
+            For pos_kardex As Int16 = 0 To DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows.Count - 1
+                If DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows(pos_kardex).Item("clave_materia") = clave_materia Then
+                    For pos_equiv As Int16 = 0 To DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows.Count - 1
+                        If DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows(pos_equiv).Item("clave_materia") = DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows(pos_kardex).Item("clave_materia_revalidada") Then
+                            clave_materia_revalidada = DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATREVAL).Rows(pos_equiv).Item("clave_materia")
                             Return True
                         End If
                     Next
@@ -308,10 +308,10 @@ Partial Public Class F_InscripcionTaller
 
     Private Function Busca_Nombre_Materia(ByVal clave_materia As String) As String
         'Buscamos el nombre de la materia en la primera tabla de las consultas
-        If DS_DatosInscripcion.Tables(0) IsNot Nothing Then
-            For pos_mat As Int16 = 0 To DS_DatosInscripcion.Tables(0).Rows.Count - 1
-                If DS_DatosInscripcion.Tables(0).Rows(pos_mat).Item("clave_materia") = clave_materia Then
-                    Return CType(DS_DatosInscripcion.Tables(0).Rows(pos_mat).Item("nombre"), String)
+        If DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATERIAS) IsNot Nothing Then
+            For pos_mat As Int16 = 0 To DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATERIAS).Rows.Count - 1
+                If DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATERIAS).Rows(pos_mat).Item("clave_materia") = clave_materia Then
+                    Return CType(DS_DatosInscripcion.Tables(TABLAS_INSCRIP.MATERIAS).Rows(pos_mat).Item("nombre"), String)
                 End If
             Next
         End If

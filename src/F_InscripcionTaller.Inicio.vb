@@ -56,14 +56,14 @@ Partial Public Class F_InscripcionTaller
     Private Sub F_InscripcionTaller_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         'Elimina la imagen
-        If (CType(CType(panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image IsNot Nothing) Then
+        If (CType(CType(panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image IsNot Nothing) Then
             ' The picture box is found by position (0,0) inside the panel at (0,0), so a layout
             ' change breaks these casts.
-            CType(CType(panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image.Dispose()
+            CType(CType(panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image.Dispose()
             ' After Dispose the reference is cleared so the box never paints an image that has
             ' been disposed.
-            CType(CType(panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image = Nothing
-            CType(CType(panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Refresh()
+            CType(CType(panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image = Nothing
+            CType(CType(panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Refresh()
         End If
 
     End Sub
@@ -131,12 +131,12 @@ Partial Public Class F_InscripcionTaller
                     DS_DatosInscripcion = Consulta_Datos_Inscripcion_BD(clave_carrera, ciclo_inscripcion, periodo_inscripcion, nivel_taller)
 
                     'CUPO ACTIVO   tb_menu_cupos
-                    If (DS_DatosInscripcion IsNot Nothing) AndAlso (DS_DatosInscripcion.Tables(4) IsNot Nothing AndAlso
-                                                                    DS_DatosInscripcion.Tables(4).Rows.Count > 0) Then
+                    If (DS_DatosInscripcion IsNot Nothing) AndAlso (DS_DatosInscripcion.Tables(TABLAS_INSCRIP.CUPO_ACTIVO) IsNot Nothing AndAlso
+                                                                    DS_DatosInscripcion.Tables(TABLAS_INSCRIP.CUPO_ACTIVO).Rows.Count > 0) Then
 
                         ' True in the first cell of the first row means total quota; False means
                         ' intermediate.
-                        Dim cupo_total As Boolean = CBool(DS_DatosInscripcion.Tables(4).Rows(0)(0))
+                        Dim cupo_total As Boolean = CBool(DS_DatosInscripcion.Tables(TABLAS_INSCRIP.CUPO_ACTIVO).Rows(0)(0))
                         If (cupo_total = True) Then
 
                             cupo_activo = CUPOS.TOTAL
@@ -159,10 +159,10 @@ Partial Public Class F_InscripcionTaller
                     End If
 
                     'Obtendrá los grupos abiertos por nivel
-                    If (DS_DatosInscripcion IsNot Nothing) AndAlso (DS_DatosInscripcion.Tables(5) IsNot Nothing AndAlso
-                                                                    DS_DatosInscripcion.Tables(5).Rows.Count > 0) Then
+                    If (DS_DatosInscripcion IsNot Nothing) AndAlso (DS_DatosInscripcion.Tables(TABLAS_INSCRIP.GPOS_TALLER) IsNot Nothing AndAlso
+                                                                    DS_DatosInscripcion.Tables(TABLAS_INSCRIP.GPOS_TALLER).Rows.Count > 0) Then
 
-                        lista_gruposxnivel = Regresa_Lista_Grupos_TallerxNivel(nivel_taller, DS_DatosInscripcion.Tables(5))
+                        lista_gruposxnivel = Regresa_Lista_Grupos_TallerxNivel(nivel_taller, DS_DatosInscripcion.Tables(TABLAS_INSCRIP.GPOS_TALLER))
 
                         If (lista_gruposxnivel IsNot Nothing) AndAlso (lista_gruposxnivel.Count > 0) Then
 

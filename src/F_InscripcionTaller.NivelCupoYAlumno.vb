@@ -368,20 +368,20 @@ Partial Public Class F_InscripcionTaller
 
         If muestra Then
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 1), TextBox).Text = row.Item("nombre")
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
                        GetControlFromPosition(0, 3), Label).Text = row.Item("generacion")
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
                                   GetControlFromPosition(0, 5), Label).Text = row.Item("clave_plan_estudios")
 
             ' plan is kept for the next ID lookup, which passes it to
             ' Consulta_Carrera_Plan_Generacion3.
             Me.plan = row.Item("clave_plan_estudios")
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 7), Label).Text = row.Item("carrera")
 
 
@@ -396,10 +396,10 @@ Partial Public Class F_InscripcionTaller
 
                 If fotografia_alumno IsNot Nothing Then
 
-                    CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                    CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                       TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image = fotografia_alumno
 
-                    CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                    CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                           TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Refresh()
 
                 End If
@@ -412,16 +412,16 @@ Partial Public Class F_InscripcionTaller
         Else
             bandera_existe_alumno = False
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 1), TextBox).Text = "?"
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 3), Label).Text = "?"
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 5), Label).Text = "?"
 
-            CType(CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
+            CType(CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 0), TableLayoutPanel). _
             GetControlFromPosition(0, 7), Label).Text = "?"
 
             If fotografia_alumno IsNot Nothing Then
@@ -430,17 +430,17 @@ Partial Public Class F_InscripcionTaller
             End If
 
             'Limpia imagen
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                   TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Image = My.Resources.nfoto
 
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                   TableLayoutPanel).GetControlFromPosition(0, 0), PictureBox).Refresh()
 
             ' The ID box is emptied, focused and selected so the next ID can be typed at once.
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Refresh()
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Focus()
-            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).SelectAll()
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Refresh()
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Focus()
+            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).SelectAll()
 
         End If
 
@@ -509,7 +509,7 @@ Partial Public Class F_InscripcionTaller
             Me.tb_clave_unica_tl.BackColor = Color.Beige
             Me.tb_clave_unica_tl.Refresh()
 
-            clave_unica = CType(CType(Me.panel_principal.GetControlFromPosition(0, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text
+            clave_unica = CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0), TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text
 
             If Not clave_unica = "" Then
                 ' On a non-digit, EsNumerico already clears the box and shows its own error, so
@@ -542,7 +542,7 @@ Partial Public Class F_InscripcionTaller
 
                                 Me.Muestra_Datos_Alumno(False, Nothing)
 
-                                CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                                CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                             TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
 
                                 MessageBox.Show("¡ LA CLAVE NO EXISTE !", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -557,7 +557,7 @@ Partial Public Class F_InscripcionTaller
                             'Regresa a estado original
                             'Selecciona nuevamente la clave si el alumno no se encuenta
 
-                            CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                            CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                         TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
 
                             Me.Update()
@@ -570,7 +570,7 @@ Partial Public Class F_InscripcionTaller
                         'Regresa a estado original
                         'Selecciona nuevamente la clave si el alumno no se encuenta
 
-                        CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                        CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                     TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
 
                         Me.Update()
@@ -731,10 +731,10 @@ Partial Public Class F_InscripcionTaller
                 MessageBox.Show(" ¡ LA CLAVE UNICA SOLO LLEVA NUMEROS !",
                                               "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.Update()
-                CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                               TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Text = ""
 
-                CType(CType(Me.panel_principal.GetControlFromPosition(0, 0),
+                CType(CType(Me.panel_principal.GetControlFromPosition(COL_DAT_ALU, 0),
                                               TableLayoutPanel).GetControlFromPosition(1, 1), TextBox).Refresh()
                 Me.tb_clave_unica_tl.Select()
                 Me.tb_clave_unica_tl.Focus()

@@ -15,7 +15,7 @@ Partial Public Class F_InscripcionTaller
         Me.panel_principal.Update()
         ' Places one card per group, reusing the designer card and creating the rest. It must run
         ' before Actualiza_Inscritos_PanelesxGrupos, which only updates cards it finds by name.
-        Dim cont_paneles_colum As Short = 1
+        Dim cont_paneles_colum As Short = COL_INI_PANEL
         Dim cont_paneles_ren As Short = 0
         Dim renglones_tlp = 2
         Dim hay_alumnos_inscritos As Short = -1
@@ -57,10 +57,10 @@ Partial Public Class F_InscripcionTaller
             End If
             ' The counters start at column 1, row 0. Cell (0,0) of panel_principal is never
             ' filled, and cell (1,0) is the designer card, which is refilled instead of created.
-            If cont_paneles_colum = 0 And cont_paneles_ren = 0 Then
+            If cont_paneles_colum = COL_DAT_ALU And cont_paneles_ren = 0 Then
             Else
 
-                If cont_paneles_colum = 1 And cont_paneles_ren = 0 Then
+                If cont_paneles_colum = COL_INI_PANEL And cont_paneles_ren = 0 Then
 
 
                     control_ = Me.panel_principal.GetControlFromPosition(cont_paneles_colum, 0)
@@ -287,7 +287,7 @@ Partial Public Class F_InscripcionTaller
         ' SI SOLO ES AGREGAR ALUMNOS REVISAMOS EL CONTROL DE ALUMNOS*******************
         For i As Short = 0 To CShort(Me.panel_principal.RowCount - 1) Step 1
             For j As Short = 0 To CShort(Me.panel_principal.ColumnCount - 1) Step 1
-                If j = 0 And i = 0 Then
+                If j = COL_DAT_ALU And i = 0 Then
 
                 Else
 

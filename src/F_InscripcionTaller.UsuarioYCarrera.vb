@@ -454,7 +454,7 @@ Partial Public Class F_InscripcionTaller
     End Function
 
     ''' <summary>
-    ''' Same rule as the overload above, except that for career 003 a level of 10 is always allowed,
+    ''' Same rule as the overload above, except that for career 003 level X (10) is always allowed,
     ''' whoever taught before. Careers 020 and other careers behave exactly as in the three-argument
     ''' version.
     ''' </summary>
@@ -468,7 +468,7 @@ Partial Public Class F_InscripcionTaller
                     mensaje = CType(dt_datos_talleres.Rows(0).Item("profesor"), String)
                 End If
             ElseIf (carrera = "003") Then
-                If (nivel <> 10) Then
+                If (nivel <> NIVELES.X) Then
                     Dim bandera As Boolean = False
                     For index As Short = 0 To dt_datos_talleres.Rows.Count - 1
                         If (CType(dt_datos_talleres.Rows(index).Item("rpe_profesor"), String).Trim = rpe_profesor.Trim) Then
