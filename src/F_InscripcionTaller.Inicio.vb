@@ -68,7 +68,7 @@ Partial Public Class F_InscripcionTaller
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub F_InscripcionTaller_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim User1 As String = ""
 

@@ -194,33 +194,33 @@ Partial Public Class F_InscripcionTaller
     ''' The header goes in row 1, the student list in row 2 and the quota in row 3; row 0 is left
     ''' empty.
     ''' </summary>
-    Private Function Crea_Paneles_Nuevos(ByVal lab_nom1 As String, ByVal lab_cupo2 As String,
-                                         ByVal name_list As String, ByVal grupo As GRUPOS, ByVal pb_nom3 As String, ByVal DT_inscritos As DataTable, ByVal indice As String) As TableLayoutPanel
-        Dim new_tlp_header = New TableLayoutPanel
+    Private Function Crea_Paneles_Nuevos(ByVal nombre_lab_nombre As String, ByVal nombre_lab_cupo As String,
+                                         ByVal name_list As String, ByVal grupo As GRUPOS, ByVal nombre_pb_foto As String, ByVal DT_inscritos As DataTable, ByVal indice As String) As TableLayoutPanel
+        Dim new_tlp_grupo = New TableLayoutPanel
         Dim cupo_gpo As Short = 0
-        new_tlp_header.Size = Me.TableLayoutPanel1.Size
-        new_tlp_header.Margin = Me.TableLayoutPanel1.Margin
-        new_tlp_header.ColumnCount = Me.TableLayoutPanel1.ColumnCount
-        new_tlp_header.RowCount = Me.TableLayoutPanel1.RowCount
-        new_tlp_header.Name = grupo.clave_materia & "_" & grupo.clave_grupo & "_" & CStr(grupo.rpe_profesor) & "_" & grupo.nivel.ToString
+        new_tlp_grupo.Size = Me.TableLayoutPanel1.Size
+        new_tlp_grupo.Margin = Me.TableLayoutPanel1.Margin
+        new_tlp_grupo.ColumnCount = Me.TableLayoutPanel1.ColumnCount
+        new_tlp_grupo.RowCount = Me.TableLayoutPanel1.RowCount
+        new_tlp_grupo.Name = grupo.clave_materia & "_" & grupo.clave_grupo & "_" & CStr(grupo.rpe_profesor) & "_" & grupo.nivel.ToString
 
 
         ' Only column 0 and rows 0-3 of TableLayoutPanel1 are copied, so that panel must keep at
         ' least four row styles or the indexer throws.
         Dim new_columstyle0 As New ColumnStyle(Me.TableLayoutPanel1.ColumnStyles(0).SizeType, Me.TableLayoutPanel1.ColumnStyles(0).Width)
-        new_tlp_header.ColumnStyles.Add(new_columstyle0)
+        new_tlp_grupo.ColumnStyles.Add(new_columstyle0)
 
         Dim new_rowstyle0 As New RowStyle(Me.TableLayoutPanel1.RowStyles(0).SizeType, Me.TableLayoutPanel1.RowStyles(0).Height)
-        new_tlp_header.RowStyles.Add(new_rowstyle0)
+        new_tlp_grupo.RowStyles.Add(new_rowstyle0)
 
         Dim new_rowstyle1 As New RowStyle(Me.TableLayoutPanel1.RowStyles(1).SizeType, Me.TableLayoutPanel1.RowStyles(1).Height)
-        new_tlp_header.RowStyles.Add(new_rowstyle1)
+        new_tlp_grupo.RowStyles.Add(new_rowstyle1)
 
         Dim new_rowstyle2 As New RowStyle(Me.TableLayoutPanel1.RowStyles(2).SizeType, Me.TableLayoutPanel1.RowStyles(2).Height)
-        new_tlp_header.RowStyles.Add(new_rowstyle2)
+        new_tlp_grupo.RowStyles.Add(new_rowstyle2)
 
         Dim new_rowstyle3 As New RowStyle(Me.TableLayoutPanel1.RowStyles(3).SizeType, Me.TableLayoutPanel1.RowStyles(3).Height)
-        new_tlp_header.RowStyles.Add(new_rowstyle3)
+        new_tlp_grupo.RowStyles.Add(new_rowstyle3)
 
         Dim new_tlp_titulos As New TableLayoutPanel
         new_tlp_titulos.Size = Me.TableLayoutPanel4.Size
@@ -241,7 +241,7 @@ Partial Public Class F_InscripcionTaller
 
         'Crear PictureBox# 
         Dim new_profesor As New PictureBox
-        new_profesor.Name = pb_nom3
+        new_profesor.Name = nombre_pb_foto
         ' The header template must hold a PictureBox at (0,0) and a Label at (1,0). Other controls
         ' make these casts throw.
         new_profesor.Size = CType(Me.TableLayoutPanel4.GetControlFromPosition(0, 0), PictureBox).Size
@@ -252,7 +252,7 @@ Partial Public Class F_InscripcionTaller
         new_nombre.Margin = CType(Me.TableLayoutPanel4.GetControlFromPosition(1, 0), Label).Margin
         new_nombre.Size = CType(Me.TableLayoutPanel4.GetControlFromPosition(1, 0), Label).Size
         new_nombre.Font = CType(Me.TableLayoutPanel4.GetControlFromPosition(1, 0), Label).Font
-        new_nombre.Name = lab_nom1
+        new_nombre.Name = nombre_lab_nombre
         If clave_carrera <> "001" Then
             new_nombre.Text = grupo.nombre_profesor & vbNewLine & vbNewLine & "GRUPO : " & grupo.clave_grupo & " en " & grupo.nombre_salon
         Else
@@ -262,7 +262,7 @@ Partial Public Class F_InscripcionTaller
         new_tlp_titulos.Controls.Add(new_nombre, 1, 0)
         'Crear Label#  CUPO
         Dim new_cupo As New Label
-        new_cupo.Name = lab_cupo2
+        new_cupo.Name = nombre_lab_cupo
         new_cupo.AutoSize = True
         If cupo_activo = CUPOS.TOTAL Then
             new_cupo.Text = "CUPO : " & grupo.cupo_total
@@ -271,11 +271,11 @@ Partial Public Class F_InscripcionTaller
             new_cupo.Text = "CUPO : " & grupo.cupo_intermedio
             cupo_gpo = grupo.cupo_intermedio
         End If
-        new_tlp_header.Controls.Add(new_tlp_titulos, 0, 1)
-        new_tlp_header.Controls.Add(Me.Crea_ListView(name_list, DT_inscritos, cupo_gpo), 0, 2)
-        new_tlp_header.Controls.Add(new_cupo, 0, 3)
+        new_tlp_grupo.Controls.Add(new_tlp_titulos, 0, 1)
+        new_tlp_grupo.Controls.Add(Me.Crea_ListView(name_list, DT_inscritos, cupo_gpo), 0, 2)
+        new_tlp_grupo.Controls.Add(new_cupo, 0, 3)
 
-        Return new_tlp_header
+        Return new_tlp_grupo
     End Function
     ''' <summary>
     ''' Finds the card whose list carries the group's key and rewrites its columns, quota and
