@@ -70,12 +70,12 @@ Partial Public Class F_InscripcionTaller
 
     Private Sub F_InscripcionTaller_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim User1 As String = ""
+        Dim usuario_actual As String = ""
 
         ' Modality starts as NO_HAY so it has a value if Load stops before the data is read.
         modalidad_inscripcion = MODALIDAD.NO_HAY
 
-        If (Validar_Usuario(User1) = True) Then
+        If (Validar_Usuario(usuario_actual) = True) Then
 
             pb_fondo.BackgroundImage = My.Resources.fondo
             pb_fondo.BackgroundImageLayout = ImageLayout.Stretch
@@ -87,7 +87,7 @@ Partial Public Class F_InscripcionTaller
             cupo_activo = CUPOS.INTERMEDIO
 
             'Obtiene el nombre de la carrera
-            If (Regresa_Clave_carrera_Nombre(User1, clave_carrera, lab_nombre_carrera.Text) = False) Then
+            If (Regresa_Clave_carrera_Nombre(usuario_actual, clave_carrera, lab_nombre_carrera.Text) = False) Then
                 ' Without a carrera the form cannot load its data and closes.
                 MessageBox.Show("NO seleccionó la carrera, la Aplicación será cerrada", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.Close()
